@@ -1,0 +1,56 @@
+Partial Class GARVIDEXControl
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents gbDUTCommParam As System.Windows.Forms.GroupBox
+    Friend WithEvents rb33k_SW As System.Windows.Forms.RadioButton
+    Friend WithEvents rb83k_SW As System.Windows.Forms.RadioButton
+    Friend WithEvents gbLINBaud As System.Windows.Forms.GroupBox
+    Friend WithEvents rb19200 As System.Windows.Forms.RadioButton
+    Friend WithEvents rb9600 As System.Windows.Forms.RadioButton
+    Friend WithEvents rb2400 As System.Windows.Forms.RadioButton
+    Friend WithEvents rbLINBRUser As System.Windows.Forms.RadioButton
+    Friend WithEvents tbLINBRUser As System.Windows.Forms.TextBox
+    Friend WithEvents gbKlineBaud As System.Windows.Forms.GroupBox
+    Friend WithEvents tbKLineBRUser As System.Windows.Forms.TextBox
+    Friend WithEvents rbKLineBRUser As System.Windows.Forms.RadioButton
+    Friend WithEvents gbSWBaud As System.Windows.Forms.GroupBox
+    Friend WithEvents gbGARVIDEXSettings As System.Windows.Forms.GroupBox
+    Friend WithEvents tblGARVIDEXSettings As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents cbGARVIDEXPortName As System.Windows.Forms.ComboBox
+    Friend WithEvents scHSCanOrSWCan As System.Windows.Forms.SplitContainer
+    Friend WithEvents scKlineOrLIN As System.Windows.Forms.SplitContainer
+    Friend WithEvents gbHSBaud As System.Windows.Forms.GroupBox
+    Friend WithEvents rb500K_HS As System.Windows.Forms.RadioButton
+    Friend WithEvents rb250K_HS As System.Windows.Forms.RadioButton
+    Friend WithEvents rb125K_HS As System.Windows.Forms.RadioButton
+    Friend WithEvents rb1000K_HS As System.Windows.Forms.RadioButton
+    Friend WithEvents rb8M_HS As System.Windows.Forms.RadioButton
+    Friend WithEvents rb4M_HS As System.Windows.Forms.RadioButton
+    Friend WithEvents rb2M_HS As System.Windows.Forms.RadioButton
+    Friend WithEvents cbPortEnabled As System.Windows.Forms.CheckBox
+    Friend WithEvents gbPortEnabled As System.Windows.Forms.GroupBox
+    Friend WithEvents btnNetworkState As System.Windows.Forms.Button
+    Friend WithEvents gbPortName As System.Windows.Forms.GroupBox
+    Friend WithEvents gbNetwork As System.Windows.Forms.GroupBox
+    Friend WithEvents gbHSCANFDBaud As System.Windows.Forms.GroupBox
+    Friend WithEvents tblCANBaud As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents tlpNetwork As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents lblNetworkState As System.Windows.Forms.Label
+    Friend WithEvents gbCOMMsg As System.Windows.Forms.GroupBox
+    Friend WithEvents tlpCOMMsg As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents btnSetPeriodicGroupEnDis As System.Windows.Forms.Button
+    Friend WithEvents lblSendMessage As System.Windows.Forms.Label
+    Friend WithEvents tbSendMessage As System.Windows.Forms.TextBox
+    Friend WithEvents btnSend As System.Windows.Forms.Button
+    Friend WithEvents btnInitializeGARVIDEX As System.Windows.Forms.Button
+    Friend WithEvents lblDiagnosticMsg As System.Windows.Forms.Label
+    Friend WithEvents cbDiagnosticCOMMsg As System.Windows.Forms.ComboBox
+    Friend WithEvents gbDisplayCOM As System.Windows.Forms.GroupBox
+    Friend WithEvents cbClear As System.Windows.Forms.CheckBox
+    Friend WithEvents DisplayCOMSpread As FarPoint.Win.Spread.FpSpread
+    Friend WithEvents DisplayCOMSpread_Sheet1 As FarPoint.Win.Spread.SheetView
+    Friend WithEvents cbDisplayCOMEnabled As System.Windows.Forms.CheckBox
+    Friend WithEvents BtnRemove As System.Windows.Forms.Button
+    Friend WithEvents BtnAdd As System.Windows.Forms.Button
+    Friend WithEvents lblModel As System.Windows.Forms.Label
+End Class
