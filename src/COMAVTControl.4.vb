@@ -475,7 +475,6 @@ Partial Public Class COMAVTControl
     End Sub
 
     '--------- DisplayReceivedPacket ------------------------------------------------------------------
-    Delegate Sub dDisplayReceivedPacket(ByVal RcvMessage As String)
     Public Sub DisplayReceivedPacket(ByVal RcvMessage As String)
         ' Packets may arrive off the UI thread, so the call is marshalled through Invoke. Failures
         ' there, such as a disposed control, are ignored.

@@ -1,6 +1,5 @@
 Imports System.Threading
 Imports System.Runtime.Serialization.Formatters.Binary
-Imports Microsoft.VisualBasic.CallType
 Partial Public Class ClassGARVIDEX
     Partial Public Class ClassCOMHandler
         Public _GARVIDEXIdx As Integer

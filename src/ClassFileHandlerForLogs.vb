@@ -24,6 +24,10 @@ Public Class ClassFileHandlerForLogs
         TesterCOM_
         PWMIO_
     End Enum
+    ' The COM traffic log is the CAN_ log that ClassCOMHandler writes (WriteFile type 5).
+    Public Enum FileIdentification
+        DiagnosticTrafficCOM = LogFileTypes.CAN_
+    End Enum
     ''' <summary>
     ''' These are the column indexes of TesterCOMLogs; SetupLogDimensions sizes that array from this
     ''' member count.

@@ -1714,13 +1714,7 @@ Partial Public Class ClassGARVIDEX
 
                         ElseIf sLineItem(0).ToUpper = UCase("LIN_CMD_SendRcvCksumToHost") _
                         Then
-                            ' The LIN_CMD_SetRcvBufferTimeout key is handled by the branch above,
-                            ' which comes first.
                             GetGARVIDEX_CommandContent(sLineItem(1), Configuration.LIN_CMD.SendRcvCksumToHost)
-
-                        ElseIf sLineItem(0).ToUpper = UCase("LIN_CMD_SetRcvBufferTimeout") _
-                        Then
-                            GetGARVIDEX_CommandContent(sLineItem(1), Configuration.LIN_CMD.SetRcvBufferTimeout)
 
                         ElseIf sLineItem(0).ToUpper = UCase("KLINE_CMD_Mode") _
                         Then

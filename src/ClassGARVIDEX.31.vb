@@ -344,6 +344,10 @@ Partial Public Class ClassGARVIDEX
             PC = 0
             CTL = 1
         End Enum
+        Enum ECUTestTxOptions
+            TransmitOptionNoXmit = 0
+            TransmitOptionXmit = 1
+        End Enum
         Enum CTLPC_GARVIDEX
             PC = 0
             GARVIDEX = 1

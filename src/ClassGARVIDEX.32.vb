@@ -15,6 +15,7 @@ Partial Public Class ClassGARVIDEX
         GARVIDEX843
         GARVIDEX853
         GARVIDEX423
+        Unknown = None
     End Enum
 
     Public Enum ChannelTypes
@@ -158,14 +159,15 @@ Partial Public Class ClassGARVIDEX
         Public Const MasterTime As Double = 0.02048
     End Structure
 
-    Public Enum GARVIDEXSpecialCANMsgTypes
+    Public Enum GARVIDEXSpecialMsgTypes
         NONE
         ARC
         RUP
         CAC
-        RC3
-        RC5
+        RC3Manual
+        RC5Manual
         RCCRC
+        RC2
     End Enum
 
     Public Enum GARVIDEXSpecialLINMsgTypes

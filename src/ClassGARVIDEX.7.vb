@@ -55,6 +55,31 @@ Partial Public Class ClassGARVIDEX
 
     End Structure
 
+    ' ValueStruct.Type codes at the positions of ValueStruct.ValueTypes (_Double 1, _int64 2, _Uint64 3, _Uint64H 5, _String 6, _State 8).
+    Public Enum DataTypeEnum
+        Unknown
+        Number
+        NumberD
+        NumberU64
+        NumberH = 5
+        [STRING]
+        HEX
+        [ENUM]
+        CalDate
+        FWVERSION
+    End Enum
+    ' The same codes for DecodeByBit. HexAscii is compared with an EncodeAndDecodeTypes code.
+    Public Enum ValueTypes
+        Dbl = 1
+        [Long]
+        UINT64D = 4
+        UINT64H
+        Str
+        ACK = 6
+        Bool = 8
+        HexAscii = TesterCommonFunctions.EncodeAndDecodeTypes.HEX
+    End Enum
+
 #Region "GARVIDEX"
     ''' <summary>
     ''' This is a value type holding references (Stopwatch, Queue, ClassCOMHandler, arrays). A copy

@@ -201,6 +201,20 @@ Partial Public Class ClassGARVIDEX
         Dim EncodeDecodeByType As Integer
         Dim LastByteIdx As Integer
     End Structure
+    ' EncodeDecodeByType values: the encoders test 2 and leave 1, as TesterCommonFunctions.EncodeDecodeByTypes.
+    Public Enum EncodeDecodeByTypes
+        Normal
+        ByPosition
+        Bit
+        ByField = 2
+    End Enum
+    Public Enum EncodeDecodeBy
+        Undefined
+    End Enum
+    Public Enum EncodeDecodeTypes
+        Unknown
+        ASCII = TesterCommonFunctions.EncodeAndDecodeTypes.ASCII
+    End Enum
     ''' <summary>
     ''' ex holds text, not an Exception object.
     ''' </summary>
@@ -212,6 +226,22 @@ Partial Public Class ClassGARVIDEX
         Dim RetryCount As Integer
         Dim ex As String
     End Structure
+    ' Codes of ErrorMessages Code.Ctrl.GARVIDEX: E30xx "GARVIDEX Network" (as SendGARVIDEXMessageNormal), E36xx "CAN CMD".
+    Public Enum ErrorCodes
+        NONE = 0
+        NoError_ = 0
+        ErrorSetGARVIDEXRelay = -3004
+        ErrorClearCounters = -3004
+        ErrorWriteSocket = -3005
+        ErrorInitializeCom = -3006
+        ErrorInitializeExtraCom = -3007
+        ErrorReconnectGARVIDEX = -3008
+        GARVIDEXSendCommand = -3630
+    End Enum
+    Public Enum GARVIDEXErrorCodes
+        CAN_Comm_Err_Master = -3645
+        CAN_BadArgument = -3646
+    End Enum
     Public Structure KLINEStruct
         Dim Use As Boolean
         Dim Enabled As Boolean
@@ -272,15 +302,15 @@ Partial Public Class ClassGARVIDEX
     ''' </summary>
     Public Enum RCCRC_Indexes
         Name
-        RC_Width
-        RC_Byte_Index
-        RC_Bit_Index
-        RC_Value
-        RC_Increment_Decrement
-        RC_Maximum
-        CRC_Type
-        CRC_Byte_Index
-        CRC_Byte_Count
+        CodeWidth
+        RCCodeIndex
+        BitIndex
+        CodeIndex
+        BitValue
+        CRCWidth
+        CRCType
+        CRCIndex
+        CRCValue
     End Enum
     ''' <summary>
     ''' Unknown is 0, the value a field of this type has before assignment. Inserting members shifts
@@ -298,6 +328,10 @@ Partial Public Class ClassGARVIDEX
         ExtraCommands
         Signals
         ExtraSignals
+        TxIntervalStart
+    End Enum
+    Public Enum LinRcvTypes
+        Received = RcvAndXmitMsgTypes.Commands
     End Enum
     Public Structure RcvMsgStruct
         Dim EXP As ClassCOMMessage

@@ -2,14 +2,6 @@ Imports System.IO
 Imports SoldaBex.TesterCommonFunctions
 Partial Public Class GARVIDEXControl
     Inherits UserControl
-    ''' <summary>
-    ''' The character set is Auto and SetLastError is True, so after a failed lookup
-    ''' Marshal.GetLastWin32Error can report the reason.
-    ''' </summary>
-    <System.Runtime.InteropServices.DllImport("user32.dll", CharSet:=System.Runtime.InteropServices.CharSet.Auto, SetLastError:=True)>
-    Private Shared Function FindWindow(lpClassName As String,
-        lpWindowName As String) As IntPtr
-    End Function
 
     ''' <summary>
     ''' This holds a single script command line: its description, the transmit bytes and whether the

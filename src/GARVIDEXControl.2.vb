@@ -44,17 +44,17 @@ Partial Public Class GARVIDEXControl
         cbGARVIDEXPortName.Items.Clear()
 
         GARVIDEXNo = 0
-        For i = 0 To NoOfAVTsPerDut - 1
-            For CANCnt = 0 To NoOfCANPortsPerGARVIDEX - 1
+        For i = 0 To ClassGARVIDEX.Configuration.NoOfAVTsPerDut - 1
+            For CANCnt = 0 To ClassGARVIDEX.Configuration.NoOfCANPortsPerGARVIDEX - 1
                 ' When GARVIDEXCnt is 0, numbered simulated names are listed in place of the configured
                 ' port names, one for every CAN slot.
-                If GARVIDEXCnt = 0 Then
+                If ClassGARVIDEX.Configuration.GARVIDEXCnt = 0 Then
                     cbGARVIDEXPortName.Items.Add("SimCAN" + (CANCnt + 1).ToString)
                 Else
                     ' Only ports marked Use are listed, so a combo index does not have to match a
                     ' CAN port number.
-                    If GARVIDEX(GARVIDEXNo, i).CAN(CANCnt).Use = True Then
-                        cbGARVIDEXPortName.Items.Add(GARVIDEX(GARVIDEXNo, i).CAN(CANCnt).PortName)
+                    If ClassGARVIDEX.Configuration.GARVIDEX(GARVIDEXNo, i).CAN(CANCnt).Use = True Then
+                        cbGARVIDEXPortName.Items.Add(ClassGARVIDEX.Configuration.GARVIDEX(GARVIDEXNo, i).CAN(CANCnt).PortName)
                     End If
                 End If
             Next
@@ -62,13 +62,13 @@ Partial Public Class GARVIDEXControl
 
         ' LIN entries follow all CAN entries and K-line entries come last, so the list order is
         ' CAN, then LIN, then K-line.
-        For i = 0 To NoOfAVTsPerDut - 1
-            For LINCnt = 0 To NoOfLINPortsPerGARVIDEX - 1
-                If GARVIDEXCnt = 0 Then
+        For i = 0 To ClassGARVIDEX.Configuration.NoOfAVTsPerDut - 1
+            For LINCnt = 0 To ClassGARVIDEX.Configuration.NoOfLINPortsPerGARVIDEX - 1
+                If ClassGARVIDEX.Configuration.GARVIDEXCnt = 0 Then
                     cbGARVIDEXPortName.Items.Add("SimLIN" + (LINCnt + 1).ToString)
                 Else
-                    If GARVIDEX(GARVIDEXNo, i).LIN(LINCnt).Use = True Then
-                        cbGARVIDEXPortName.Items.Add(GARVIDEX(GARVIDEXNo, i).LIN(LINCnt).PortName)
+                    If ClassGARVIDEX.Configuration.GARVIDEX(GARVIDEXNo, i).LIN(LINCnt).Use = True Then
+                        cbGARVIDEXPortName.Items.Add(ClassGARVIDEX.Configuration.GARVIDEX(GARVIDEXNo, i).LIN(LINCnt).PortName)
                     End If
                 End If
             Next
@@ -76,12 +76,12 @@ Partial Public Class GARVIDEXControl
 
         ' Unlike CAN and LIN, K-line is filtered by Use even when simulated, and every simulated
         ' K-line gets the same name "SimKLINE1".
-        For i = 0 To NoOfAVTsPerDut - 1
-            If GARVIDEX(GARVIDEXNo, i).KLINE.Use = True Then
-                If GARVIDEXCnt = 0 Then
+        For i = 0 To ClassGARVIDEX.Configuration.NoOfAVTsPerDut - 1
+            If ClassGARVIDEX.Configuration.GARVIDEX(GARVIDEXNo, i).KLINE.Use = True Then
+                If ClassGARVIDEX.Configuration.GARVIDEXCnt = 0 Then
                     cbGARVIDEXPortName.Items.Add("SimKLINE1")
                 Else
-                    cbGARVIDEXPortName.Items.Add(GARVIDEX(GARVIDEXNo, i).KLINE.PortName)
+                    cbGARVIDEXPortName.Items.Add(ClassGARVIDEX.Configuration.GARVIDEX(GARVIDEXNo, i).KLINE.PortName)
                 End If
             End If
         Next
@@ -177,9 +177,9 @@ Partial Public Class GARVIDEXControl
 
         ' "#0.000" always shows at least one integer digit and three decimals, for example 0.05 as
         ' "0.050" and 12.3456 as "12.346".
-        tbCommandsInBetweenTime.Text = CommandsInBetweenTime.ToString("#0.000")
+        tbCommandsInBetweenTime.Text = ClassGARVIDEX.Configuration.CommandsInBetweenTime.ToString("#0.000")
 
-        NetworkStateChangedFlg = True
+        ClassGARVIDEX.Configuration.NetworkStateChangedFlg = True
 
     End Sub
 

@@ -11,32 +11,9 @@ Imports System.Threading.Thread
 Partial Public Class GARVIDEXControl
     Inherits System.Windows.Forms.UserControl
 
-#Region "Info Structure"
-    ''' <summary>
-    ''' The worker thread reads these fields on every pass, so changes to sleep time, max rows or
-    ''' the kill flag take effect on the next pass.
-    ''' </summary>
-    Structure InfoStruct
-        Public SDCardStatus As String
-        Public InitializeGARVIDEX_InProgress As Boolean
-        Public InitializeExtraGARVIDEX_InProgress As Boolean
-
-        Public ControlBackColorName As String
-
-        Public DiagnosticCOMCommands_UpdatedFlg As Boolean
-
-        Public UpdateCOMMaxRows As Integer
-        Public UpdateCOMThreadKill As Boolean
-        Public UpdateCOMThreadSleepTime As Double
-        Public AVTDWNFileFolder As String
-        Public StopScriptExecution As Boolean
-    End Structure
-
-#End Region
 
 #Region "Update COM Spread Thread"
 
-    Public Delegate Sub dDisplayAVTCMDMessageTrafficQueue(ByVal QueCount As Integer, ByVal GARVIDEXIdx As Integer, ByVal GARVIDEXOffsetOfDUTIdx As Integer)
     Public Sub DisplayAVTCMDMessageTrafficQueue(ByVal QueCount As Integer, ByVal GARVIDEXIdx As Integer, ByVal GARVIDEXOffsetOfDUTIdx As Integer)
 
         ' The worker thread blocks here until the UI thread has drawn the rows. Invoke errors,
@@ -68,7 +45,6 @@ Partial Public Class GARVIDEXControl
         End If
     End Sub
 
-    Public Delegate Sub dDisplayExtraAVTCMDMessageTrafficQueue(ByVal QueCount As Integer, ByVal GARVIDEXIdx As Integer)
     Public Sub DisplayExtraAVTCMDMessageTrafficQueue(ByVal QueCount As Integer, ByVal GARVIDEXIdx As Integer)
 
         If InvokeRequired Then

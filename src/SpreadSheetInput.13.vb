@@ -344,9 +344,8 @@ Partial Public Class SpreadSheetInput
         Enum MinMaxWarningMessageTypes
             WarningWithAccept
             WarningOnly
+            WarningOkCancel = WarningWithAccept
         End Enum
-
-        Public Custom As String
 
         Sub SetItemByFormatStyle(ByVal iFormatStyle As String, Optional ByVal iisInteger As Boolean = False, Optional ByVal iisNumericValue As Boolean = False, Optional ByVal iMin As String = "", Optional ByVal iMax As String = "")
 

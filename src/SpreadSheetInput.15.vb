@@ -26,10 +26,10 @@ Partial Public Class SpreadSheetInput
             ''' </summary>
             ''' <param name="Initialize">Initialize all</param>
             Public Function Settings(
-                                ByVal Initialize,
-                                Optional iRowCount = 0, Optional iColumnCount = 0,
-                                Optional iActiveRowIdx = 0, Optional iActiveColumnIdx = 0,
-                                Optional iRowHeaderVisible = False,
+                                ByVal Initialize As Object,
+                                Optional iRowCount As Object = 0, Optional iColumnCount As Object = 0,
+                                Optional iActiveRowIdx As Object = 0, Optional iActiveColumnIdx As Object = 0,
+                                Optional iRowHeaderVisible As Object = False,
                                 Optional ByVal iColumnHeaders() As ColumnHeaderStruct.HeadersStruct = Nothing) As List(Of String)
                 ' Bad arguments never throw. Each one falls back to its default and adds one line
                 ' to the returned list, and the method carries on.
@@ -238,7 +238,7 @@ Partial Public Class SpreadSheetInput
             '''------------------------------------------------------------------------------------------------------
             ''' <summary> Funciones para la conexión con el <see cref="SpreadSheetInput"/></summary> 
             '''------------------------------------------------------------------------------------------------------
-            Public Function SetRow(ByVal RowIdx, ByVal Row As SpreadSheetInput.InfoStruct.SpreadSheetStruct.RowStruct) As List(Of String)
+            Public Function SetRow(ByVal RowIdx As Object, ByVal Row As SpreadSheetInput.InfoStruct.SpreadSheetStruct.RowStruct) As List(Of String)
                 ' RowIdx is untyped. -1, Nothing or an unconvertible value selects the active row.
                 ' Failures are returned in the list, never thrown.
                 Dim ErrorList As New List(Of String)
@@ -416,7 +416,7 @@ Partial Public Class SpreadSheetInput
             Partial Public Structure RowHeaderStruct
                 Dim Initialized As Boolean
                 Dim Visible As Boolean
-                Dim Headers() As HeadersStruct
+                Dim Headers() As ColumnHeaderStruct.HeadersStruct
 
                 Public Sub Settings(Optional ByVal iVisible As Boolean = False)
                     Me.Initialized = True

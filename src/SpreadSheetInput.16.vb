@@ -571,6 +571,7 @@ Partial Public Class SpreadSheetInput
                         Public Enum ButtonTypes
                             EnableWhenOnly1Selected
                             EnableWhen1orMoreSelected
+                            Enable = EnableWhenOnly1Selected
 
                         End Enum
                     End Structure

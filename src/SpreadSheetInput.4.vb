@@ -137,7 +137,7 @@ Partial Public Class SpreadSheetInput
                 If Info.InputArray.Edit.Array.Cells(e.Row, e.Column).Type = InfoStruct.CellTypes.BrowseButton Then
                     ' Every browse button writes its result into the cell to its right, in both
                     ' the sheet and the Info array.
-                    If Info.InputArray.Edit.Array.Cells(e.Row, e.Column).Browse.Type = SpreadSheetStruct.CellStruct.BrowseStruct.BrowseTypes.CompletePathAndFilename Then
+                    If Info.InputArray.Edit.Array.Cells(e.Row, e.Column).Browse.Type = SpreadSheetStruct.CellStruct.BrowseStruct.BrowseTypes.File Then
                         Dim od As New OpenFileDialog()
                         od.Title = Info.InputArray.Edit.Array.Cells(e.Row, e.Column).Browse.Title
                         od.InitialDirectory = Info.InputArray.Edit.Array.Cells(e.Row, e.Column).Browse.InitialDirectory

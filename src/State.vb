@@ -540,6 +540,7 @@ Partial Public Class SpreadSheetInput
       UnknownSection
       TextPassword
       ProgressBar
+      None
     End Enum
     ''' <summary>
     ''' With no explicit values, Center is 0 and Right is 5.

@@ -211,13 +211,6 @@ Partial Module TesterCommonFunctions
                         Exit Do
                     End If
 
-                    If IsNothing(eq) = True Then 'Need to use a spread cell to compute the result so we don't have to write equation parsing code!
-                        eq = New FarPoint.Win.Spread.FpSpread
-                        eq.Sheets.Count += 1
-                        eq.Sheets(0) = New FarPoint.Win.Spread.SheetView
-                        eq.Sheets(0).RowCount = 1
-                        eq.Sheets(0).ColumnCount = 1
-                    End If
                     SyncLock eqSyncRoot
                         eq.Sheets(0).Cells(0, 0).Formula = BitWiseStruc(BitWiseStrucIdx).RightEquation
 

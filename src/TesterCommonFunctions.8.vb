@@ -508,6 +508,32 @@ DO_AGAIN:
         Unsigned
         Signed
         IEEEDouble
+        UnsignedPackedIntNotInvInProLast
+        UnsignedPackedIntNotInvInProFirst
+        UnsignedPackedIntNotInvExport
+        UnsignedPackedIntInvExport
+        UnsignedPackedIntInvImport
+        UnsignedIntExportInvert
+        UnsignedIntExportNotInvert
+        UnsignedIntImportInvert
+        SignedPackedIntMSBFirst
+        SignedPackedIntMSBLast
+        SignedPackedIntLSBFirst
+        SignedPackedIntLSBLast
+        UnsignedIntOfst100MSBValueOfst311LSBToLate
+        UnsignedIntOfst100MSBValueOfst311LSBToMarly
+        UnsignedIntOfst100MSBValueOfst311LSBReverseToLate
+        UnsignedIntOfst100MSBValueOfst311LSBReverseToMarly
+        UnsignedIntOfst100LSBValueOfst311MSBToLate
+        UnsignedIntOfst100LSBValueOfst311MSBToMarly
+        UnsignedIntOfst100LSBValueOfst311MSBReverseToLate
+        TTdTyre_mbar
+        TTdTyre_psi
+        TTdTyre_kpa
+        VIN
+        ASCII_Chars = ASCII
+        BCD_Chars = BCD
+        Formula = HEX
     End Enum
 
     Structure Defaults

@@ -1354,10 +1354,6 @@ Partial Public Class ClassGARVIDEX
                 WR.WriteLine(Temp)
                 Temp = "CMD_LIN_EnableLINOperations_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.EnableLINOperations_GARVIDEX423)
                 WR.WriteLine(Temp)
-                Temp = ";This specifies the GARVIDEX command for LIN Periodic Group1 Operations type"
-                WR.WriteLine(Temp)
-                Temp = "CMD_LIN_EnableLINOperations_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.EnableLINOperations_GARVIDEX423)
-                WR.WriteLine(Temp)
                 Temp = ""
                 WR.WriteLine(Temp)
                 Temp = ";"
@@ -1394,10 +1390,6 @@ Partial Public Class ClassGARVIDEX
                 Temp = ";This specifies the GARVIDEX command for LIN to SendRcvCksum to Host"
                 WR.WriteLine(Temp)
                 Temp = "CMD_LIN_SendRcvCksumToHost = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SendRcvCksumToHost)
-                WR.WriteLine(Temp)
-                Temp = ";This specifies the GARVIDEX command for LIN to Set RcvBuffer Timeout"
-                WR.WriteLine(Temp)
-                Temp = "CMD_LIN_SetRcvBufferTimeout = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SetRcvBufferTimeout)
                 WR.WriteLine(Temp)
 
 

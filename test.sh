@@ -1,0 +1,14 @@
+#!/usr/bin/env bash
+# Builds the program, its stand-ins and the tests, then runs the tests under Mono and Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")"
+dotnet build SoldaBex.slnx -nologo -v q
+cd tests/bin
+set +e
+MONO_IOMAP=all LANG=C xvfb-run -a -s "-screen 0 1600x1200x24" mono xunit.console.exe SoldaBex.Tests.dll -parallel none -noshadow -noappdomain | tee xunit.log
+rc=${PIPESTATUS[0]}
+set -e
+# The closing line that CI reads: N passed, N failed.
+grep -Eo 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+' xunit.log | tail -1 |
+  awk -F'[:,] *' '{ print "xunit: " $2-$4-$6-$8 " passed, " $4+$6 " failed, " $8 " skipped" }'
+exit $rc

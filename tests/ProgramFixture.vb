@@ -1,0 +1,98 @@
+Imports System.Threading
+''' <summary>
+''' Runs the program as its start does: the device stand-in on 127.0.0.1, the stand-in settings
+''' pointing at it, and TestForm on a UI thread of its own. The tests reach the window through Ui.
+''' </summary>
+Public Class ProgramFixture
+    Implements IDisposable
+
+    Public Const DevicePort As Integer = 10003
+    Public Form As TestForm
+    Private ReadOnly UiThread As Thread
+    Private ReadOnly Device As Process
+    Private ReadOnly DeviceLines As New List(Of String)
+
+    Public Sub New()
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        File.WriteAllText("GARVIDEXConfiguration.ini", File.ReadAllText("../../stubs/GARVIDEXConfiguration.ini").Replace("IPPort = 10001", "IPPort = " & DevicePort))
+        Device = Process.Start(New ProcessStartInfo("mono", "../../stubs/Device/bin/Debug/GARVIDEXDevice.exe " & DevicePort & " GARVIDEX423") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True})
+        AddHandler Device.OutputDataReceived, Sub(s, e)
+                                                  SyncLock DeviceLines
+                                                      If e.Data IsNot Nothing Then DeviceLines.Add(e.Data)
+                                                  End SyncLock
+                                              End Sub
+        Device.BeginOutputReadLine()
+        Dim Shown As New ManualResetEventSlim
+        UiThread = New Thread(Sub()
+                                  Form = New TestForm
+                                  AddHandler Form.Shown, Sub() Shown.Set()
+                                  Application.Run(Form)
+                              End Sub)
+        UiThread.SetApartmentState(ApartmentState.STA)
+        UiThread.Start()
+        If Not Shown.Wait(120000) Then Throw New TimeoutException("TestForm did not open")
+    End Sub
+
+    ''' <summary>Runs on the UI thread and returns its result.</summary>
+    Public Function Ui(Of T)(Work As Func(Of T)) As T
+        Return CType(Form.Invoke(Work), T)
+    End Function
+
+    Public Sub Ui(Work As Action)
+        Form.Invoke(Work)
+    End Sub
+
+    ''' <summary>Starts work on the UI thread without waiting, for work that opens a modal window.</summary>
+    Public Sub UiBegin(Work As Action)
+        Form.BeginInvoke(Work)
+    End Sub
+
+    Public Shared Function WaitFor(Condition As Func(Of Boolean), Optional Seconds As Double = 15) As Boolean
+        Dim Timer = Stopwatch.StartNew()
+        Do Until Condition()
+            If Timer.Elapsed.TotalSeconds > Seconds Then Return False
+            Thread.Sleep(50)
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>Waits for an open window whose title holds TitlePart, or of that type, and returns it.</summary>
+    Public Function WaitForWindow(TitlePart As String, Optional Seconds As Double = 15) As Form
+        Dim Found As Form = Nothing
+        WaitFor(Function()
+                    Found = Ui(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso (f.Text.Contains(TitlePart) OrElse f.GetType.Name = TitlePart)))
+                    Return Found IsNot Nothing
+                End Function, Seconds)
+        Return Found
+    End Function
+
+    ''' <summary>Closes a window (a message box, a dialog) on the UI thread.</summary>
+    Public Sub CloseWindow(Window As Form, Optional Result As DialogResult = DialogResult.OK)
+        Ui(Sub()
+               Window.DialogResult = Result
+               Window.Close()
+           End Sub)
+    End Sub
+
+    ''' <summary>The lines the device stand-in has printed so far.</summary>
+    Public Function DeviceOutput() As String
+        SyncLock DeviceLines
+            Return String.Join(vbLf, DeviceLines)
+        End SyncLock
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Ui(Sub() Form.Close())
+            UiThread.Join(60000)
+        Finally
+            If Not Device.HasExited Then Device.Kill()
+        End Try
+    End Sub
+End Class
+
+<CollectionDefinition("Program")>
+Public Class ProgramCollection
+    Implements ICollectionFixture(Of ProgramFixture)
+End Class
