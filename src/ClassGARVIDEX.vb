@@ -8,6 +8,10 @@ Imports System.Runtime.InteropServices
 
 Partial Public Class ClassGARVIDEX
     Public Shared Configuration As ConfigurationStruct
+    ' Mono 6.8 does not scan the references inside a class's static data when that data is one
+    ' value type larger than 256 words, so the strings and arrays in Configuration were collected
+    ' or moved under it. Two more static words make it scan them.
+    Private Shared MonoStaticRootsPad1, MonoStaticRootsPad2 As Object
     Public Sub New()
         Reload(False)
     End Sub

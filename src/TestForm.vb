@@ -186,6 +186,8 @@ Public Class TestForm
 
     Private Sub mnuAbout_Click(sender As Object, e As EventArgs) Handles mnuAbout.Click
         Using About As New SplashScreen1
+            ' The box has no control box: as the About box it is closed with its Close About button.
+            About.btnCloseAbout.Visible = True
             About.ShowDialog(Me)
         End Using
     End Sub

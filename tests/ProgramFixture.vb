@@ -7,6 +7,8 @@ Public Class ProgramFixture
     Implements IDisposable
 
     Public Const DevicePort As Integer = 10003
+    ''' <summary>Any loopback address; SOLDABEX_TEST_ADDRESS lets runs side by side use their own.</summary>
+    Public Shared ReadOnly DeviceAddress As String = If(Environment.GetEnvironmentVariable("SOLDABEX_TEST_ADDRESS"), "127.0.0.1")
     Public Form As TestForm
     Private ReadOnly UiThread As Thread
     Private ReadOnly Device As Process
@@ -14,8 +16,9 @@ Public Class ProgramFixture
 
     Public Sub New()
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
-        File.WriteAllText("GARVIDEXConfiguration.ini", File.ReadAllText("../../stubs/GARVIDEXConfiguration.ini").Replace("IPPort = 10001", "IPPort = " & DevicePort))
-        Device = Process.Start(New ProcessStartInfo("mono", "../../stubs/Device/bin/Debug/GARVIDEXDevice.exe " & DevicePort & " GARVIDEX423") With {
+        File.WriteAllText("GARVIDEXConfiguration.ini", File.ReadAllText("../../stubs/GARVIDEXConfiguration.ini").
+            Replace("IPPort = 10001", "IPPort = " & DevicePort).Replace("IpAddresses = 127.0.0.1", "IpAddresses = " & DeviceAddress))
+        Device = Process.Start(New ProcessStartInfo("mono", "../../stubs/Device/bin/Debug/GARVIDEXDevice.exe " & DevicePort & " GARVIDEX423 " & DeviceAddress) With {
             .UseShellExecute = False, .RedirectStandardOutput = True})
         AddHandler Device.OutputDataReceived, Sub(s, e)
                                                   SyncLock DeviceLines

@@ -1,6 +1,6 @@
 ' Stand-in for the GARVIDEX CAN/LIN interface device (models GARVIDEX423, GARVIDEX843, GARVIDEX853)
 ' that SoldaBex (ClassGARVIDEX.ClassCOMHandler) drives over TCP. Each connection is one device.
-' Usage: mono GARVIDEXDevice.exe [port=10001] [model=GARVIDEX423]
+' Usage: mono GARVIDEXDevice.exe [port=10001] [model=GARVIDEX423] [address=127.0.0.1, any loopback address]
 ' Host -> device: header 11 LL <LL bytes> | 12 HH LL <HHLL bytes> | B <B and 0F bytes>.
 ' Commands (5x, 7x, E1, F1 ...) get no answer, except reset F1 A5 -> 91 12 and CAN mode E1 99 -> 91 10.
 ' CAN frames are answered as an ECU on the response ID (0x7DF -> 0x7E8, 18DAxxyy -> 18DAyyxx, else ID + 8):
@@ -18,9 +18,11 @@ Module Device
         Dim port = If(args.Length > 0, CInt(args(0)), 10001)
         Dim model = If(args.Length > 1, args(1).ToUpper, "GARVIDEX423")
         Is423 = model.EndsWith("423")
-        Dim server As New TcpListener(IPAddress.Loopback, port)
+        Dim address = If(args.Length > 2, IPAddress.Parse(args(2)), IPAddress.Loopback)
+        If Not IPAddress.IsLoopback(address) Then Throw New ArgumentException("The stand-in listens on loopback addresses only.")
+        Dim server As New TcpListener(address, port)
         server.Start()
-        Log(model & " listening on 127.0.0.1:" & port)
+        Log(model & " listening on " & address.ToString & ":" & port)
         Dim no = 0
         Do
             no += 1
