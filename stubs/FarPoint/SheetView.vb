@@ -648,7 +648,11 @@ Namespace FarPoint.Win.Spread
             End Set
         End Property
 
-        Public WriteOnly Property BackColor As Color
+        Public Property BackColor As Color
+            Get
+                Dim l = If(S Is Nothing OrElse K <> 0, Nothing, S.Line(S.RowList, Index))
+                Return If(l Is Nothing, Color.Empty, l.Back)
+            End Get
             Set(v As Color)
                 Apply(Sub(l, st) st.Back = v)
             End Set
