@@ -164,7 +164,8 @@ Public Class TestForm
                         .GARVIDEX(j, i).DisconnectedTimer.Elapsed.TotalSeconds >= .DisconnectedTime Then
                         .GARVIDEX(j, i).ConnectFlg = True
                     End If
-                    If .GARVIDEX(j, i).ConnectFlg AndAlso
+                    ' A failed attempt ends the attempts until the user asks again, which clears ErrorFlg.
+                    If .GARVIDEX(j, i).ConnectFlg AndAlso Not .GARVIDEX(j, i).ErrorFlg AndAlso
                         .GARVIDEX(j, i).ConnectBetweenAttemptTimer.Elapsed.TotalSeconds >= .ConnectBetweenAttemptTime Then
                         If .GARVIDEX(j, i).COMHandler.Connect() AndAlso PIF.GARVIDEX.GARVIDEXControl.Info.SendOnConnect Then
                             .GARVIDEX(j, i).SendInitializeFlg = True

@@ -43,6 +43,9 @@ Public Class ApplicationLogTests
         Try
             P.Ui(Sub() TestForm.PIF.GARVIDEX.GARVIDEXControl.btnNetworkState.PerformClick())
             Assert.True(ProgramFixture.WaitFor(Function() Rows().Any(Function(r) r.StartsWith("-3000|Connect|"))))
+            Dim Box = P.WaitForWindow("Network Error!")
+            Assert.NotNull(Box)
+            P.CloseWindow(Box)
         Finally
             ClassGARVIDEX.Configuration.GARVIDEX(0, 0).ConnectFlg = False
             ProgramFixture.WaitFor(Function() Not ClassGARVIDEX.Configuration.GARVIDEX(0, 0).isInConnect)
