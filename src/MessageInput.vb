@@ -48,6 +48,22 @@ Public Class MessageInput
         'Die zentrale SpreadSheet Control Library wird aufgerufen
         info.SpreadInput.SetupSpreadSheetInputForm(Nothing, True, 0, 0)
 
+        ' The example offers the context menu's items that have handlers: rows and clipboard.
+        If ShowExample Then
+            Dim MenuItems As New SpreadSheetInput.ContextMenuItemsStruct
+            MenuItems.Initialize()
+            MenuItems.MenuEnabled = True
+            MenuItems.InsertRowsToolStripMenuItem.Visible = True
+            MenuItems.InsertRowWSelectionToolStripMenuItem.Visible = True
+            MenuItems.InsertRowsWSelectionToolStripMenuItem.Visible = True
+            MenuItems.DeleteRowsToolStripMenuItem.Visible = True
+            MenuItems.CopyToolStripMenuItem1.Visible = True
+            MenuItems.CutToolStripMenuItem1.Visible = True
+            MenuItems.PasteToolStripMenuItem1.Visible = True
+            MenuItems.PasteInsertToolStripMenuItem1.Visible = True
+            info.SpreadInput.UpdateContextMenuItems_Invoke(MenuItems)
+        End If
+
     End Sub
 
     Public Sub UpdateTitle_Invoke(ByVal Title As String)

@@ -235,7 +235,7 @@ Partial Public Class SpreadSheetInput
         Cell.Settings(InfoStruct.Categories.None, InfoStruct.CellTypes.BrowseButton, Color.White.Name, Color.Black.Name, 1, 1, "", False, False, "", "Red", False, False, False)
         ' The filter uses the "description|pattern" form of Windows Forms file dialog filters.
         ' This cell sets Browse instead of Text.
-        Cell.Browse.Settings(0, "abc.ini", "", "INI (*.ini)|*.ini", "", True, False)
+        Cell.Browse.Settings(0, , "abc.ini", "", "INI (*.ini)|*.ini", True, False)
         Cell.Operation.Settings(0, False, Nothing)
         InputArray.Edit.Array.SetCell(-1, -1, Cell)
 
@@ -349,6 +349,21 @@ Partial Public Class SpreadSheetInput
         Cell.Operation.Settings(0, False, Nothing)
         InputArray.Edit.Array.SetCell(-1, -1, Cell)
 
+
+        'Row templates for the inserted rows: a locked heading, an edit cell and a locked description
+        Column.Settings(120)
+        Cell.Settings(InfoStruct.Categories.None, InfoStruct.CellTypes.Text, Color.White.Name, Color.Black.Name, 1, 1, "", True, False, "", "Red", False, False, False)
+        Cell.Text.Settings("Microsoft Sans Serif", 8.25, False, False, False, 2, 1, "", "", "", False, False, "", "", "")
+        InputArray.Edit.EditText.Heading.Column = Column
+        InputArray.Edit.EditText.Heading.Cell = Cell
+        InputArray.Edit.EditText.Description.Column = Column
+        InputArray.Edit.EditText.Description.Cell = Cell
+        Cell.Settings(InfoStruct.Categories.None, InfoStruct.CellTypes.Text, Color.White.Name, Color.Black.Name, 1, 1, "", False, False, "", "Red", False, False, False)
+        InputArray.Edit.EditText.Selection.Column = {Column}
+        InputArray.Edit.EditText.Selection.Cell = {Cell}
+        InputArray.Edit.EditTextWithEqual.Heading = InputArray.Edit.EditText.Heading
+        InputArray.Edit.EditTextWithEqual.Selection = InputArray.Edit.EditText.Selection
+        InputArray.Edit.EditTextWithEqual.Description = InputArray.Edit.EditText.Description
 
         'End Of Edit Array
         Return InputArray

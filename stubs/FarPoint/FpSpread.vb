@@ -286,7 +286,11 @@ Namespace FarPoint.Win.Spread
         Private Sub G_CellMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles G.CellMouseClick
             If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
             RaiseEvent CellClick(Me, New CellClickEventArgs(e.RowIndex, e.ColumnIndex, False))
-            If Not IsDisposed AndAlso e.Button = MouseButtons.Left Then Act(e.RowIndex, e.ColumnIndex)
+            ' After the grid's own click handling: a handler of ButtonClicked may close the form,
+            ' and Mono's grid goes on using its rows after this event.
+            If e.Button = MouseButtons.Left Then Later(Sub()
+                                                          If Not IsDisposed Then Act(e.RowIndex, e.ColumnIndex)
+                                                      End Sub)
         End Sub
 
         ' Mono raises no cell click for the row header.
