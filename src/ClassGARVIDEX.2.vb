@@ -43,6 +43,7 @@ Partial Public Class ClassGARVIDEX
 
         'v4.0.0 changed from Configuration to GARVIDEXConfiguration (also hardcoded name in LoadSaveConfigFile (frmMain.vb)
         Dim ConfigFilename As String = "GARVIDEXConfiguration.ini"
+        LoadGARVIDEXConfig.FileName = ConfigFilename
 
         Try
             ' A missing file is reported as DoesNotExist without throwing, and Configuration is

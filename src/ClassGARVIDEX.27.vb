@@ -153,6 +153,7 @@ Partial Public Class ClassGARVIDEX
                                             ' as read.
                                             If NetworkReadTime <= 0 Then NetworkReadTime = 0.5
                                         ElseIf strSplit(0).ToUpper = UCase("NetworkWriteTime") Then
+                                            NetworkWriteTime = Val32(strSplit(1))
                                             If NetworkWriteTime <= 0 Then NetworkWriteTime = 0.5
                                         ElseIf strSplit(0).ToUpper = UCase("ReadThreadTimeout") Then
                                             ReadThreadTimeout = Val32(strSplit(1))

@@ -57,7 +57,7 @@ Partial Public Class ClassGARVIDEX
                 ' The unique name keeps each error file from overwriting an earlier one.
                 Dim FileName As String = "GARVIDEXConfiguration_<Guid>.~sv".Replace("<Guid>", TesterCommonFunctions.GetUniqueFileName)
                 TesterCommonFunctions.SaveErrorListToCSVFile(FileName, TempErrorList)
-                System.Diagnostics.Process.Start("NotePad.exe", Application.StartupPath & "\" & FileName)
+                System.Diagnostics.Process.Start("NotePad.exe", """" & Application.StartupPath & "\" & FileName & """")
             End If
             MessageBox.Show("Error: " & FileOpenStatus.Status.ToString & Environment.NewLine & Environment.NewLine & "See Notepad for further Error information.", "Error Opening File: " & FileOpenStatus.FileName.ToString, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If

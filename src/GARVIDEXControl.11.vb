@@ -399,12 +399,16 @@ Partial Public Class GARVIDEXControl
             ' Passing Nothing as the class name matches a window of any class whose title equals
             ' the full folder path. A folder window is found only when its title shows that exact
             ' path.
-            hWnd = FindWindow(Nothing, WindowTitle)
+            ' Where user32 is missing (Mono on Linux) the call throws; no window counts as found.
+            Try
+                hWnd = FindWindow(Nothing, WindowTitle)
+            Catch ex As Exception
+            End Try
             'If the window is already open, switch to it.
             If hWnd.Equals(hWndNull) Then
                 ' When no matching window is found, a new Explorer window is opened on the log
                 ' folder.
-                System.Diagnostics.Process.Start("explorer.exe", Application.StartupPath & "\" & Info.AVTCMDLogFileFolder)
+                System.Diagnostics.Process.Start("explorer.exe", """" & Application.StartupPath & "\" & Info.AVTCMDLogFileFolder & """")
             Else
                 ' When a window is found, it is activated and sent Enter ("~") instead of opening
                 ' a second window. Any failure to activate or send keys is swallowed by the Catch.

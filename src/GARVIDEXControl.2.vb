@@ -136,7 +136,7 @@ Partial Public Class GARVIDEXControl
                     FName = ("DiagnosticAVTCMDMsgsErrors_<Guid>.~sv".Replace("<Guid>", TesterCommonFunctions.GetUniqueFileName))
                     TesterCommonFunctions.SaveErrorListToCSVFile(FName, ErrorList)
 
-                    Process.Start("NotePad.exe", Application.StartupPath & "\" & FName)
+                    Process.Start("NotePad.exe", """" & Application.StartupPath & "\" & FName & """")
 
                 End If
 

@@ -267,10 +267,10 @@ Partial Public Class GARVIDEXControl
         End Select
     End Sub
     Sub SetSWMode(Mode As String)
-        ' Any string other than "HighSpeed" or "Wakeup", including an empty string, selects
-        ' Normal.
+        ' Any string other than "Highspeed" or "Wakeup" (the names of
+        ' CANPortSWTransceiverTypes), including an empty string, selects Normal.
         Select Case Mode
-            Case "HighSpeed"
+            Case "Highspeed"
                 rbSWCHighSpeed.Checked = True
             Case "Wakeup"
                 rbSWCWakeup.Checked = True
@@ -490,7 +490,11 @@ _GARVIDEX.Port.Idx <= ClassGARVIDEX.Configuration.NoOfLINPortsPerGARVIDEX Then
         If IsNumeric(tbKLineBRUser.Text) AndAlso Val(tbKLineBRUser.Text) > 0 Then
             Try
                 Dim GARVIDEX_Command As String = GetSelectedKLineBaudRateCMDFromSelection(tbKLineBRUser.Text)
-
+                For AVTidx As Integer = 0 To ClassGARVIDEX.Configuration.GARVIDEXCnt - 1
+                    For dutidx As Integer = 0 To ClassGARVIDEX.Configuration.NoOfAVTsPerDut - 1
+                        ClassGARVIDEX.Configuration.GARVIDEX(AVTidx, dutidx).KLINE.BaudRateCMD = GARVIDEX_Command
+                    Next
+                Next
 
                 tbKLineBRUser.BackColor = TesterParameters.TextNormal
                 _GARVIDEXClass.WriteGARVIDEXConfig()

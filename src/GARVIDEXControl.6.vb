@@ -328,7 +328,7 @@ Partial Public Class GARVIDEXControl
             If ErrorList.Count > 0 Then
                 Dim ErrorFileName As String = ("DiagnosticAVTCMDMsgsErrors_<Guid>.~sv").Replace("<Guid>", TesterCommonFunctions.GetUniqueFileName)
                 SaveErrorListToCSVFile(ErrorFileName, ErrorList)
-                Process.Start("NotePad.exe", Application.StartupPath & "\" & ErrorFileName)
+                Process.Start("NotePad.exe", """" & Application.StartupPath & "\" & ErrorFileName & """")
                 ' Well-formed rows are already loaded at this point. The status still reports
                 ' ErrorDuringRead whenever any row was rejected.
                 BS.Status = ClassFileHandlerForLogs.FileOpenStatusStruct.FileOpenStatus.ErrorDuringRead

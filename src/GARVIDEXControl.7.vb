@@ -77,7 +77,7 @@ Partial Public Class GARVIDEXControl
             If ErrorList.Count > 0 Then
                 Dim FileNameForErrorList As String = "DiagnosticAVTCMDMsgsErrors_<Guid>.~sv".Replace("<Guid>", TesterCommonFunctions.GetUniqueFileName)
                 TesterCommonFunctions.SaveErrorListToCSVFile(FileNameForErrorList, ErrorList)
-                Process.Start("NotePad.exe", Application.StartupPath & "\" & FileNameForErrorList)
+                Process.Start("NotePad.exe", """" & Application.StartupPath & "\" & FileNameForErrorList & """")
                 ' Lines that passed the checks stay in DWNFileCommands even when errors are
                 ' reported, so a failed load can still leave a partial command list.
                 Result.Status = ClassFileHandlerForLogs.FileOpenStatusStruct.FileOpenStatus.ErrorDuringRead
@@ -401,9 +401,10 @@ Partial Public Class GARVIDEXControl
         btnIPPort.BackColor = TesterParameters.btnHighLight
         btnIPPort.Update()
         ClassGARVIDEX.Configuration.IPPort = SetIPPort(ClassGARVIDEX.Configuration.IPPort)
-        ' The port dialog does not change the address. This copies the stored address back into
-        ' unit (0, 0) before the config is written.
+        ' The port dialog does not change the address. This copies the stored address and the new
+        ' port into unit (0, 0), whose values the connection uses, before the config is written.
         ClassGARVIDEX.Configuration.GARVIDEX(0, 0).IPAddress = ClassGARVIDEX.Configuration.IpAddresses
+        ClassGARVIDEX.Configuration.GARVIDEX(0, 0).IPPort = ClassGARVIDEX.Configuration.IPPort
         If TestForm.TestInfo.AppFlags.MultipleInstance = False Then
             ClassGARVIDEX.Configuration.IpAddressesSaved = ClassGARVIDEX.Configuration.IpAddresses
         End If

@@ -741,22 +741,20 @@ Partial Public Class ClassGARVIDEX
                         WR.WriteLine(Temp)
                         Temp = ""
                         WR.WriteLine(Temp)
-                        ' K-Line has a single port per GARVIDEX, and this index is only used in the
-                        ' comment text.
+                        ' K-Line has a single port per GARVIDEX; the loader needs a character after
+                        ' the K-line key names, so this index is written after them.
                         Dim AVTKLINEPortIdx As Integer = 0
                         Temp = ";This specifies if KLine is enabled for DUTIdx: " & j.ToString & " GARVIDEXOffsetOfDUTIdx: " & GARVIDEXOffsetOfDUTIdx.ToString & " AVTKLINEPortIdx " & AVTKLINEPortIdx.ToString
                         WR.WriteLine(Temp)
-                        ' KLINE is a single structure rather than an array, so its keys carry no
-                        ' port number.
-                        Temp = "KLineEnabled = " & Configuration.GARVIDEX(j, GARVIDEXOffsetOfDUTIdx).KLINE.Enabled.ToString
+                        Temp = "KLineEnabled" & AVTKLINEPortIdx.ToString & " = " & Configuration.GARVIDEX(j, GARVIDEXOffsetOfDUTIdx).KLINE.Enabled.ToString
                         WR.WriteLine(Temp)
                         Temp = ";This specifies the Port Name for DUTIdx: " & j.ToString & " GARVIDEXOffsetOfDUTIdx: " & GARVIDEXOffsetOfDUTIdx.ToString & " AVTKLINEPortIdx " & AVTKLINEPortIdx.ToString
                         WR.WriteLine(Temp)
-                        Temp = "KLinePortName = " & Configuration.GARVIDEX(j, GARVIDEXOffsetOfDUTIdx).KLINE.PortName
+                        Temp = "KLinePortName" & AVTKLINEPortIdx.ToString & " = " & Configuration.GARVIDEX(j, GARVIDEXOffsetOfDUTIdx).KLINE.PortName
                         WR.WriteLine(Temp)
                         Temp = ";KLINE_COMLossTime sets the time in sec for the thread to determine that there is no communication activity for DUTIdx: " & j.ToString & " GARVIDEXOffsetOfDUTIdx: " & GARVIDEXOffsetOfDUTIdx.ToString
                         WR.WriteLine(Temp)
-                        Temp = "KLINE_COMLossTime = " & Configuration.GARVIDEX(j, GARVIDEXOffsetOfDUTIdx).KLINE.COMLossTime.ToString
+                        Temp = "KLINE_COMLossTime" & AVTKLINEPortIdx.ToString & " = " & Configuration.GARVIDEX(j, GARVIDEXOffsetOfDUTIdx).KLINE.COMLossTime.ToString
                         WR.WriteLine(Temp)
 
 
@@ -808,7 +806,7 @@ Partial Public Class ClassGARVIDEX
 
                 Temp = ";This specifies the GARVIDEX command for GARVIDEX Reset"
                 WR.WriteLine(Temp)
-                Temp = "CMD_Reset = " & GetGARVIDEX_CommandContentAsString(Configuration.CMD.Reset)
+                Temp = "GARVIDEX_CMD_Reset = " & GetGARVIDEX_CommandContentAsString(Configuration.CMD.Reset)
                 WR.WriteLine(Temp)
 
                 Temp = ""
@@ -832,7 +830,7 @@ Partial Public Class ClassGARVIDEX
 
                 Temp = ";This specifies the GARVIDEX command for Receive Reset"
                 WR.WriteLine(Temp)
-                Temp = "RES_Reset = " & GetGARVIDEX_CommandContentAsString(Configuration.RES.Reset)
+                Temp = "GARVIDEX_RES_Reset = " & GetGARVIDEX_CommandContentAsString(Configuration.RES.Reset)
                 WR.WriteLine(Temp)
 
                 Temp = ""
@@ -1104,19 +1102,19 @@ Partial Public Class ClassGARVIDEX
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for CAN1 PhysicalLayer SWC"
                 WR.WriteLine(Temp)
-                Temp = "CAN1PhysicalLayerSWC = " & GetGARVIDEX_CommandContentAsString(Configuration.CAN_CMD.CAN1PhysicalLayerSWC)
+                Temp = "CAN_CMD_CAN1PhysicalLayerSWC = " & GetGARVIDEX_CommandContentAsString(Configuration.CAN_CMD.CAN1PhysicalLayerSWC)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for CAN1 PhysicalLayer 2WC"
                 WR.WriteLine(Temp)
-                Temp = "CAN1PhysicalLayer2WC = " & GetGARVIDEX_CommandContentAsString(Configuration.CAN_CMD.CAN1PhysicalLayer2WC)
+                Temp = "CAN_CMD_CAN1PhysicalLayer2WC = " & GetGARVIDEX_CommandContentAsString(Configuration.CAN_CMD.CAN1PhysicalLayer2WC)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for CAN 2W Transceiver Operational Status Disabled"
                 WR.WriteLine(Temp)
-                Temp = "CAN2WTransceiverOperationalStatusDisabled = " & GetGARVIDEX_CommandContentAsString(Configuration.CAN_CMD.CAN2WTransceiverOperationalStatusDisabled)
+                Temp = "CAN_CMD_CAN2WTransceiverOperationalStatusDisabled = " & GetGARVIDEX_CommandContentAsString(Configuration.CAN_CMD.CAN2WTransceiverOperationalStatusDisabled)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for CAN 2W Transceiver Operational Status Enabled"
                 WR.WriteLine(Temp)
-                Temp = "CAN2WTransceiverOperationalStatusEnabled = " & GetGARVIDEX_CommandContentAsString(Configuration.CAN_CMD.CAN2WTransceiverOperationalStatusEnabled)
+                Temp = "CAN_CMD_CAN2WTransceiverOperationalStatusEnabled = " & GetGARVIDEX_CommandContentAsString(Configuration.CAN_CMD.CAN2WTransceiverOperationalStatusEnabled)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for CAN for Periodic Enable"
                 WR.WriteLine(Temp)
@@ -1287,35 +1285,35 @@ Partial Public Class ClassGARVIDEX
 
                 Temp = ";This specifies the GARVIDEX command for LIN 2400 baud"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_BAUD_2400_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_2400_GARVIDEX853_Channel5)
+                Temp = "LIN_CMD_BAUD_2400_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_2400_GARVIDEX853_Channel5)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN 9600 baud"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_BAUD_9600_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_9600_GARVIDEX853_Channel5)
+                Temp = "LIN_CMD_BAUD_9600_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_9600_GARVIDEX853_Channel5)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN 19200 baud"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_BAUD_19200_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_19200_GARVIDEX853_Channel5)
+                Temp = "LIN_CMD_BAUD_19200_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_19200_GARVIDEX853_Channel5)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN USER baud"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_BAUD_USER_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_USER_GARVIDEX853_Channel5)
+                Temp = "LIN_CMD_BAUD_USER_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_USER_GARVIDEX853_Channel5)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN maximum Frame Time"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_SetMaximumFrameTime_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SetMaximumFrameTime_GARVIDEX853_Channel5)
+                Temp = "LIN_CMD_SetMaximumFrameTime_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SetMaximumFrameTime_GARVIDEX853_Channel5)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN Set P4 Time"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_SetP4time_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SetP4time_GARVIDEX853_Channel5)
+                Temp = "LIN_CMD_SetP4time_GARVIDEX853_Channel5 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SetP4time_GARVIDEX853_Channel5)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN Periodic Group1 Operations type"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_PeriodicGroup1Op_GARVIDEX853 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.PeriodicGroup1Op_GARVIDEX853)
+                Temp = "LIN_CMD_PeriodicGroup1Op_GARVIDEX853 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.PeriodicGroup1Op_GARVIDEX853)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN to Disable Receive ID byte Positioning"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_DisableReceiveIDbytePositioning_GARVIDEX853 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.DisableReceiveIDbytePositioning_GARVIDEX853)
+                Temp = "LIN_CMD_DisableReceiveIDbytePositioning_GARVIDEX853 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.DisableReceiveIDbytePositioning_GARVIDEX853)
                 WR.WriteLine(Temp)
                 Temp = ""
                 WR.WriteLine(Temp)
@@ -1340,19 +1338,19 @@ Partial Public Class ClassGARVIDEX
 
                 Temp = ";This specifies the GARVIDEX command for LIN 2400 baud"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_BAUD_2400_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_2400_GARVIDEX423)
+                Temp = "LIN_CMD_BAUD_2400_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_2400_GARVIDEX423)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN 9600 baud"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_BAUD_9600_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_9600_GARVIDEX423)
+                Temp = "LIN_CMD_BAUD_9600_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_9600_GARVIDEX423)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN 19200 baud"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_BAUD_19200_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_19200_GARVIDEX423)
+                Temp = "LIN_CMD_BAUD_19200_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.BAUD_19200_GARVIDEX423)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for Enable LIN Operations for GARVIDEX423"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_EnableLINOperations_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.EnableLINOperations_GARVIDEX423)
+                Temp = "LIN_CMD_EnableLINOperations_GARVIDEX423 = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.EnableLINOperations_GARVIDEX423)
                 WR.WriteLine(Temp)
                 Temp = ""
                 WR.WriteLine(Temp)
@@ -1381,15 +1379,15 @@ Partial Public Class ClassGARVIDEX
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN  RcvBufferTimeout"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_SetRcvBufferTimeout = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SetRcvBufferTimeout)
+                Temp = "LIN_CMD_SetRcvBufferTimeout = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SetRcvBufferTimeout)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN to Enable Inform Host of an ID Only Byte"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_EnableInformIDOnlyByte = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.EnableInformIDOnlyByte)
+                Temp = "LIN_CMD_EnableInformIDOnlyByte = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.EnableInformIDOnlyByte)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for LIN to SendRcvCksum to Host"
                 WR.WriteLine(Temp)
-                Temp = "CMD_LIN_SendRcvCksumToHost = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SendRcvCksumToHost)
+                Temp = "LIN_CMD_SendRcvCksumToHost = " & GetGARVIDEX_CommandContentAsString(Configuration.LIN_CMD.SendRcvCksumToHost)
                 WR.WriteLine(Temp)
 
 
@@ -1424,32 +1422,32 @@ Partial Public Class ClassGARVIDEX
                 WR.WriteLine(Temp)
                 ' KLINE_CMD holds the K-Line commands shared by all AVTs. The per-GARVIDEX K-Line
                 ' settings were written inside the DUT loop.
-                Temp = "KLineMode = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.Mode)
+                Temp = "KLINE_CMD_Mode = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.Mode)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for KWP Mode Baud Rate"
                 WR.WriteLine(Temp)
-                Temp = "KLineBaudRate = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.BaudRate)
+                Temp = "KLINE_CMD_BaudRate = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.BaudRate)
                 WR.WriteLine(Temp)
 
                 Temp = ";This specifies the GARVIDEX recieve buffer timeout command for KWP Mode"
                 WR.WriteLine(Temp)
-                Temp = "KLineRcvBuffTimeoutCmd = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.RcvBuffTimeoutCmd)
+                Temp = "KLINE_CMD_RcvBuffTimeoutCmd = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.RcvBuffTimeoutCmd)
                 WR.WriteLine(Temp)
 
                 Temp = ";This specifies the GARVIDEX recieve buffer timeout in ms for KWP Mode (1 - 255 Default:23)"
                 WR.WriteLine(Temp)
                 ' This is a plain number rather than a command. The 1 to 255 range in the comment
                 ' above is not checked here.
-                Temp = "KLineRcvBuffTimeoutms = " & Configuration.KLINE_CMD.RcvBuffTimeoutms.ToString
+                Temp = "KLINE_CMD_RcvBuffTimeoutms = " & Configuration.KLINE_CMD.RcvBuffTimeoutms.ToString
                 WR.WriteLine(Temp)
 
                 Temp = ";This specifies the GARVIDEX command for KWP Transmit Chksum State"
                 WR.WriteLine(Temp)
-                Temp = "KLineXmitCKSumState = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.XmitCKSumState)
+                Temp = "KLINE_CMD_XmitCKSumState = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.XmitCKSumState)
                 WR.WriteLine(Temp)
                 Temp = ";This specifies the GARVIDEX command for KWP Receive Chksum State"
                 WR.WriteLine(Temp)
-                Temp = "KLineRcvrCKSumState = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.RcvrCKSumState)
+                Temp = "KLINE_CMD_RcvrCKSumState = " & GetGARVIDEX_CommandContentAsString(Configuration.KLINE_CMD.RcvrCKSumState)
                 WR.WriteLine(Temp)
 
 
