@@ -223,8 +223,10 @@ Partial Module TesterCommonFunctions
                     startByteCnt = EncodeParameters.ByteIdx + 1
                 End If
 
-                ' Clamp again, because matching a description may have replaced SetValue.
-                If Val32(EncodeByBitValues.SetValue) < EncodeByBitValues.Min Then
+                ' Clamp again, because matching a description may have replaced SetValue. As above,
+                ' Min = Max = 0 sets no range.
+                If EncodeByBitValues.Min = 0 AndAlso EncodeByBitValues.Max = 0 Then
+                ElseIf Val32(EncodeByBitValues.SetValue) < EncodeByBitValues.Min Then
                     EncodeByBitValues.SetValue = EncodeByBitValues.Min.ToString
                 ElseIf Val32(EncodeByBitValues.SetValue) > EncodeByBitValues.Max Then
                     EncodeByBitValues.SetValue = EncodeByBitValues.Max.ToString
@@ -381,8 +383,26 @@ Partial Module TesterCommonFunctions
 #End Region
 
 #Region "------ CheckSetValue ------"
+    ''' <summary>
+    ''' Checks the Actual text of a set value and puts the outcome into SetValue._Error: with
+    ''' ValueDescriptions it must be one of them; a numeric type must be a number (0x/&amp;H hex
+    ''' allowed) inside Min..Max, where Min = Max = 0 sets no range. True when it fails.
+    ''' </summary>
     Public Function CheckSetValue(ByVal CheckSetValues As CheckSetValuesStruct, ByRef SetValue As ClassGARVIDEX.ValueStruct) As Boolean
-        Return False
+        Dim Actual As String = If(SetValue.Actual, "").Trim
+        SetValue._Error = New ClassGARVIDEX.ValueStruct.ErrorStruct With {.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.None, .Text = ""}
+        If Not IsNothing(CheckSetValues.ValueDescriptions) AndAlso CheckSetValues.ValueDescriptions.Length > 0 Then
+            If Array.Exists(CheckSetValues.ValueDescriptions, Function(d) d.Trim.ToUpper = Actual.ToUpper) Then Return False
+            SetValue._Error = New ClassGARVIDEX.ValueStruct.ErrorStruct With {.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.CheckSetValue_InvalidValue, .Text = "Error: CheckSetValue: " & Actual & " is not one of " & String.Join(";", CheckSetValues.ValueDescriptions)}
+        ElseIf IsDecodeTypeNumeric(CheckSetValues.EncodeDecodeType) Then
+            Dim Number As String = Actual.ToUpper.Replace("0X", "&H")
+            If Not IsNumeric(Number) Then
+                SetValue._Error = New ClassGARVIDEX.ValueStruct.ErrorStruct With {.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.CheckSetValue_InvalidValue, .Text = "Error: CheckSetValue: " & Actual & " is not a number"}
+            ElseIf (CheckSetValues.Min <> CheckSetValues.Max OrElse CheckSetValues.Min <> 0) AndAlso (Val(Number) < CheckSetValues.Min OrElse Val(Number) > CheckSetValues.Max) Then
+                SetValue._Error = New ClassGARVIDEX.ValueStruct.ErrorStruct With {.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.CheckSetValue_MinMax, .Text = "Error: CheckSetValue: " & Actual & " is outside Min " & CheckSetValues.Min.ToString & " Max " & CheckSetValues.Max.ToString}
+            End If
+        End If
+        Return SetValue._Error.Type <> ClassGARVIDEX.ValueStruct.ErrorTypes.None
     End Function
 #End Region
 

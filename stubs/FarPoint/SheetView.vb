@@ -201,7 +201,7 @@ Namespace FarPoint.Win.Spread
                 If TypeOf v Is Boolean Then Return If(CBool(v), "TRUE", "FALSE")
                 Return Convert.ToString(v, CultureInfo.InvariantCulture)
             Catch ex As Exception
-                Return "#Error: " & ex.Message
+                Return "Error: " & ex.Message
             End Try
         End Function
 
