@@ -192,7 +192,9 @@ Public Class SpreadSheetInputTests
         Click(M, M.info.SpreadInput.EditSpread, 3, 1, True)
         Dim Dialog = P.WaitForWindow("Select File")
         Assert.Contains("INI (*.ini)", P.Ui(Function() String.Join("|", Texts(Dialog).Select(Function(c) c.Text))))
-        P.Ui(Sub() Texts(Dialog).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick())
+        ' The dialog opens in the folder it last showed, so the user gives the file's whole path.
+        P.Ui(Sub() Texts(Dialog).First(Function(c) TypeOf c Is ComboBox AndAlso c.Text = "abc.ini").Text = Path.GetFullPath("abc.ini"))
+        P.UiBegin(Sub() Texts(Dialog).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick())
         Assert.True(ProgramFixture.WaitFor(Function() Cur(M, 3, 2) <> ""))
         Assert.Equal(Path.GetFullPath("abc.ini"), Cur(M, 3, 2))
         Assert.Equal(Cur(M, 3, 2), P.Ui(Function() Sheet(M).GetText(3, 2)))
