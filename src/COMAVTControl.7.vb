@@ -195,8 +195,9 @@ Partial Public Class COMAVTControl
         End If
     End Sub
     Private Sub cbLogToFolder_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cbLogToFolder.Click
-        ' Shows a message only; the check state is not changed here.
-        If TestForm.TestInfo.DriveSpace.Value > TestForm.TestInfo.DriveSpace.LowLimit Then
+        ' Shows a message only, when CheckedChanged refused for lack of space; the check state is
+        ' not changed here.
+        If Not (TestForm.TestInfo.DriveSpace.ValueGB > TestForm.TestInfo.DriveSpace.LowLimit) Then
             Dim Msg As String = ""
             Msg &= "Drive Space in GB: " & TestForm.TestInfo.DriveSpace.ValueGB.ToString("#0.0") & Environment.NewLine
             Msg &= "Exceeds the ADT space limit of: " & TestForm.TestInfo.DriveSpace.LowLimit.ToString() & Environment.NewLine & Environment.NewLine

@@ -18,6 +18,19 @@ Partial Public Class COMAVTControl
                     cbXmitObjectNumber, tbXmitFlowPacket, cbRcvExpectMF, cbAVTISO15765, cbCANFD, cbHigh_NormalSpeed}
                 SendControl.Enabled = Enflg
             Next
+            ' A CAN port shows its own frame options: its transmit object number and ISO15765 mode as
+            ' stored, and CAN FD only on the GARVIDEX423's ports 2 and 3.
+            Dim PortIdx As Integer = Configuration.FoundAVTCANPortIdx
+            If Enflg AndAlso PortIdx >= 0 AndAlso PortIdx <= 3 Then
+                With ClassGARVIDEX.Configuration
+                    cbXmitObjectNumber.SelectedIndex = {.GARVIDEX423BufferXmitBufferObjectCAN0, .GARVIDEX423BufferXmitBufferObjectCAN1, .GARVIDEX423BufferXmitBufferObjectCAN2, .GARVIDEX423BufferXmitBufferObjectCAN3}(PortIdx)
+                    cbAVTISO15765.Checked = {.ISO15765CAN0, .ISO15765CAN1, .ISO15765CAN2, .ISO15765CAN3}(PortIdx).Type = ClassGARVIDEX.ConfigurationStruct.ISO15765CANStruct.Mode15765Types.GARVIDEX
+                    cbCANFD.Visible = .GARVIDEXModelType = ClassGARVIDEX.GARVIDEXModelTypes.GARVIDEX423 AndAlso PortIdx >= 2
+                End With
+            Else
+                cbCANFD.Visible = False
+            End If
+            cbHigh_NormalSpeed.Visible = cbCANFD.Visible AndAlso cbCANFD.Checked
         End If
     End Sub
 

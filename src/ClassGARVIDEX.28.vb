@@ -495,7 +495,7 @@ Partial Public Class ClassGARVIDEX
                     Case 55
                         ID = "37"
                     Case 56
-                        ID = "7B"
+                        ID = "78"
                     Case 57
                         ID = "39"
                     Case 58
@@ -635,7 +635,7 @@ Partial Public Class ClassGARVIDEX
                     Case UInt32.Parse(55)
                         Id = Convert.ToUInt32(55 And &HFF)
                     Case UInt32.Parse(56)
-                        Id = Convert.ToUInt32(123 And &HFF)
+                        Id = Convert.ToUInt32(120 And &HFF)
                     Case UInt32.Parse(57)
                         Id = Convert.ToUInt32(57 And &HFF)
                     Case UInt32.Parse(58)
@@ -776,7 +776,7 @@ Partial Public Class ClassGARVIDEX
                         Id = Convert.ToUInt32(54 And &HFF)
                     Case UInt32.Parse(55)
                         Id = Convert.ToUInt32(55 And &HFF)
-                    Case UInt32.Parse(123)
+                    Case UInt32.Parse(120)
                         Id = Convert.ToUInt32(56 And &HFF)
                     Case UInt32.Parse(57)
                         Id = Convert.ToUInt32(57 And &HFF)

@@ -92,15 +92,16 @@ Partial Public Class ClassGARVIDEX
                     End If
                 End If
 
-                ' Flag bits are 8 for a 29-bit id, 2 always, and 1 for CAN FD. The largest value,
-                ' B, is still one hex digit, so the flag byte stays two characters. A 29-bit CAN
-                ' FD frame gives "B0" and an 11-bit classic frame gives "20".
+                ' Flag bits are 8 for a 29-bit id, 2 for CAN FD (always, on this path) and 1 for
+                ' the data-phase bit-rate switch, as in the classic frame. The largest value, B, is
+                ' still one hex digit, so the flag byte stays two characters. A 29-bit CAN FD frame
+                ' with the switch gives "B0" and an 11-bit one without it gives "20".
                 Flags = 0
                 If Msg.Xmit.Id29bit Then
                     Flags = Flags Or 8
                 End If
                 Flags = Flags Or 2
-                If Msg.Xmit._423.EDL = EDL.CANFD Then
+                If Msg.Xmit._423.BRS = BRS.Data_High Then
                     Flags = Flags Or 1
                 End If
 

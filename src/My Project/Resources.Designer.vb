@@ -1,7 +1,7 @@
 Namespace My.Resources
     ''' <summary>
     ''' The program's resources: the two ISO15765 warning texts (RTF) from Resources.resx, and the
-    ''' check mark of the traffic filter menu (a blank placeholder image).
+    ''' check mark of the traffic filter menu (drawn).
     ''' </summary>
     <Global.Microsoft.VisualBasic.HideModuleName()> _
     Friend Module Resources
@@ -31,7 +31,12 @@ Namespace My.Resources
 
         Friend ReadOnly Property check() As Global.System.Drawing.Bitmap
             Get
-                If checkImage Is Nothing Then checkImage = New Global.System.Drawing.Bitmap(16, 16)
+                If checkImage Is Nothing Then
+                    checkImage = New Global.System.Drawing.Bitmap(16, 16)
+                    Using g = Global.System.Drawing.Graphics.FromImage(checkImage), p As New Global.System.Drawing.Pen(Global.System.Drawing.Color.Black, 2)
+                        g.DrawLines(p, {New Global.System.Drawing.Point(3, 8), New Global.System.Drawing.Point(6, 12), New Global.System.Drawing.Point(13, 3)})
+                    End Using
+                End If
                 Return checkImage
             End Get
         End Property

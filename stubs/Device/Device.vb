@@ -3,7 +3,8 @@
 ' Usage: mono GARVIDEXDevice.exe [port=10001] [model=GARVIDEX423] [address=127.0.0.1, any loopback address]
 ' Host -> device: header 11 LL <LL bytes> | 12 HH LL <HHLL bytes> | B <B and 0F bytes>.
 ' Commands (5x, 7x, E1, F1 ...) get no answer, except reset F1 A5 -> 91 12 and CAN mode E1 99 -> 91 10.
-' CAN frames are answered as an ECU on the response ID (0x7DF -> 0x7E8, 18DAxxyy -> 18DAyyxx, else ID + 8):
+' CAN frames are answered as an ECU on the response ID (0x7DF -> 0x7E8, 18DAxxyy -> 18DAyyxx, the program's example
+' presets 100-103 -> 140-143 and 1A120000-03 -> 1B124000-03 (plain frames, data inverted), else ID + 8):
 ' ISO-TP request with service S -> positive response S+40 with the parameters echoed; first frame -> flow
 ' control; other data -> each byte inverted. LIN frames -> slave reply on the plain ID, data inverted.
 Imports System.Net
@@ -122,6 +123,9 @@ Class Unit
         Dim d = body.Skip(off + idLen).ToArray
         Dim fdReq = (h = &H11) OrElse Is423 AndAlso (body(1) And &H20) <> 0
         Dim respId = If(ext, If((id >> 16 Or 1UI) = &H18DBUI, &H18DA0000UI Or (id And &HFFUI) << 8 Or (id >> 8 And &HFFUI), (id + 8UI) And &H1FFFFFFFUI), If(id = &H7DFUI, &H7E8UI, (id + 8UI) And &H7FFUI))
+        ' The program's example presets: plain frames on 100-103 / 1A120000-03, answered on 140-143 / 1B124000-03.
+        Dim plain = If(ext, id >= &H1A120000UI AndAlso id <= &H1A120003UI, id >= &H100UI AndAlso id <= &H103UI)
+        If plain Then respId = id + If(ext, &H1004000UI, &H40UI)
         Dim newHead = Cat(If(Is423, {ch, CByte(If(h = &H11, (body(1) And &H80) Or &H20, body(1) And &HB0))}, {ch}),
                           BitConverter.GetBytes(respId).Reverse.Skip(4 - idLen))
         If h = &H12 Then                                ' hardware ISO 15765: whole answer in one frame
@@ -129,7 +133,7 @@ Class Unit
             If d.Length > 0 Then SendCan(Answer(d))
             Return
         End If
-        Select Case If(d.Length < 2, 15, d(0) >> 4)
+        Select Case If(d.Length < 2 OrElse plain, 15, d(0) >> 4)
             Case 0      ' single frame (CAN FD: 00 LL)
                 Dim n = CInt(d(0)), st = 1
                 If n = 0 AndAlso d.Length > 1 Then n = d(1) : st = 2
