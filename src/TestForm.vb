@@ -31,7 +31,6 @@ Public Class TestForm
         ''' ValueGB is the free space of the program's drive; logging starts only above LowLimit.
         ''' </summary>
         Public Structure DriveSpaceStruct
-            Dim Value As Double
             Dim ValueGB As Double
             Dim LowLimit As Double
         End Structure

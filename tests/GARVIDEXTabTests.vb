@@ -36,7 +36,7 @@ Public Class GARVIDEXTabTests
     Private Sub Connect()
         Dim M = Mark()
         P.Ui(Sub() G.btnNetworkState.PerformClick())
-        Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() G.lblNetworkState.Text) = "Connected", 30))
+        Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() G.lblNetworkState.Text = "Connected" AndAlso G.btnNetworkState.Text = "Disconnect"), 30))
         Assert.Equal({"Disconnect", "Model: GARVIDEX-425"}, P.Ui(Function() {G.btnNetworkState.Text, G.lblModel.Text}))
         Assert.True(DeviceGot(M, "RX F1 A5"))
         With ClassGARVIDEX.Configuration.GARVIDEX(0, 0)
