@@ -14,10 +14,8 @@ Public Class COMTabTests
         Public Sub Dispose() Implements IDisposable.Dispose
             If P Is Nothing Then Return
             P.Ui(Sub() TestForm.PIF.GARVIDEX.COMControl.cbDisplayCOMEnabled.Checked = False)
-            ' The network button takes the click only while its tab is shown.
+            P.Disconnect()
             P.Ui(Sub() P.Form.tcTestForm.SelectedIndex = 0)
-            If ClassGARVIDEX.Configuration.GARVIDEX(0, 0).DeviceStatusFlg Then P.Ui(Sub() TestForm.PIF.GARVIDEX.GARVIDEXControl.btnNetworkState.PerformClick())
-            ProgramFixture.WaitFor(Function() P.Ui(Function() TestForm.PIF.GARVIDEX.GARVIDEXControl.lblNetworkState.Text) = "Disconnected")
         End Sub
     End Class
 
@@ -28,8 +26,7 @@ Public Class COMTabTests
         For Each Stray As Form In P.Ui(Function() Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot P.Form AndAlso f.Visible).ToList)
             P.CloseWindow(Stray, DialogResult.Cancel)
         Next
-        P.Ui(Sub() P.Form.tcTestForm.SelectedIndex = 0)
-        If Not ClassGARVIDEX.Configuration.GARVIDEX(0, 0).InitializedFlg Then P.Ui(Sub() TestForm.PIF.GARVIDEX.GARVIDEXControl.btnNetworkState.PerformClick())
+        If Not ClassGARVIDEX.Configuration.GARVIDEX(0, 0).InitializedFlg Then P.Connect()
         Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() C.cbCOMPortName.Items.Contains("CAN0")), 30))
         P.Ui(Sub() P.Form.tcTestForm.SelectedTab = P.Form.tpCOM)
         Mark = P.DeviceOutput().Length

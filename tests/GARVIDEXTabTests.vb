@@ -19,10 +19,6 @@ Public Class GARVIDEXTabTests
         Return P.DeviceOutput().Length
     End Function
 
-    Private Function DeviceGot(From As Integer, Frame As String, Optional Seconds As Double = 15) As Boolean
-        Return ProgramFixture.WaitFor(Function() P.DeviceOutput().Substring(From).Contains(Frame), Seconds)
-    End Function
-
     ''' <summary>The value of a key of GARVIDEXConfiguration.ini as saved.</summary>
     Private Shared Function Ini(Key As String) As String
         Return File.ReadAllLines(Path.Combine(Folder, "GARVIDEXConfiguration.ini")).Where(Function(l) l.StartsWith(Key & " = ")).Select(Function(l) l.Substring(Key.Length + 3)).FirstOrDefault()
@@ -32,22 +28,12 @@ Public Class GARVIDEXTabTests
         GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(C, New Object() {EventArgs.Empty})
     End Sub
 
-    ''' <summary>Network button; with SendOnConnect the initialization goes out and ends.</summary>
+    ''' <summary>Network button; the initialization starts with the reset command.</summary>
     Private Sub Connect()
         Dim M = Mark()
-        P.Ui(Sub() G.btnNetworkState.PerformClick())
-        Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() G.lblNetworkState.Text = "Connected" AndAlso G.btnNetworkState.Text = "Disconnect"), 30))
-        Assert.Equal({"Disconnect", "Model: GARVIDEX-425"}, P.Ui(Function() {G.btnNetworkState.Text, G.lblModel.Text}))
-        Assert.True(DeviceGot(M, "RX F1 A5"))
-        With ClassGARVIDEX.Configuration.GARVIDEX(0, 0)
-            Assert.True(ProgramFixture.WaitFor(Function() .InitializedFlg AndAlso Not .IsInitializingFlg AndAlso .CommandsToSend.Count = 0, 30))
-        End With
-    End Sub
-
-    Private Sub Disconnect()
-        If P.Ui(Function() G.lblNetworkState.Text) <> "Connected" Then Return
-        P.Ui(Sub() G.btnNetworkState.PerformClick())
-        Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() G.lblNetworkState.Text) = "Disconnected", 30))
+        P.Connect()
+        Assert.Equal("Model: GARVIDEX-425", P.Ui(Function() G.lblModel.Text))
+        Assert.True(P.DeviceGot(M, "RX F1 A5"))
     End Sub
 
     ''' <summary>Ids of the processes whose command line holds Part (the stand-ins run under mono).</summary>
@@ -158,7 +144,7 @@ Public Class GARVIDEXTabTests
     ' no device listens there is an error box and a -30xx row in the application log.
     <Fact>
     Public Sub J5_J6_PortFromTheDialogIsConnectedToAndNoListenerGivesAnError()
-        Disconnect()
+        P.Disconnect()
         Try
             SetPort("10004")
             Assert.Equal({"10004", "10004"}, {Ini("IPPort"), CStr(ClassGARVIDEX.Configuration.GARVIDEX(0, 0).IPPort)})
@@ -172,7 +158,7 @@ Public Class GARVIDEXTabTests
             SetPort(CStr(ProgramFixture.DevicePort))
         End Try
         Connect()
-        Disconnect()
+        P.Disconnect()
         Assert.Contains("disconnected", P.DeviceOutput())
     End Sub
 
@@ -185,13 +171,13 @@ Public Class GARVIDEXTabTests
             ClassGARVIDEX.Configuration.GARVIDEX(0, 0).Altered = True
             Dim M = Mark()
             P.Ui(Sub() G.btnInitializeGARVIDEX.PerformClick())
-            Assert.True(DeviceGot(M, "RX F1 A5"))
-            Assert.True(DeviceGot(M, "RX 73 11 03 01"))
+            Assert.True(P.DeviceGot(M, "RX F1 A5"))
+            Assert.True(P.DeviceGot(M, "RX 73 11 03 01"))
             Assert.True(ProgramFixture.WaitFor(Function() Not ClassGARVIDEX.Configuration.GARVIDEX(0, 0).Altered AndAlso Not P.Ui(Function() G.gbWarning.Visible)))
             Dim Ports As Func(Of String()) = Function() P.Ui(Function() TestForm.PIF.GARVIDEX.COMControl.cbCOMPortName.Items.Cast(Of Object).Select(Function(i) i.ToString).ToArray())
             Assert.True(ProgramFixture.WaitFor(Function() Ports().Contains("CAN0") AndAlso Not Ports().Any(Function(i) i.Contains("Disabled"))))
         Finally
-            Disconnect()
+            P.Disconnect()
         End Try
     End Sub
 
@@ -208,8 +194,8 @@ Public Class GARVIDEXTabTests
                  End Sub)
             Dim M = Mark()
             P.Ui(Sub() G.btnPortUpdate.PerformClick())
-            Assert.True(DeviceGot(M, "RX 73 0A 01 0B"))
-            Assert.True(DeviceGot(M, "RX 72 12 01"))
+            Assert.True(P.DeviceGot(M, "RX 73 0A 01 0B"))
+            Assert.True(P.DeviceGot(M, "RX 72 12 01"))
             Assert.Equal({"SW", "HIGHSPEED"}, {Ini("CANPortType1"), Ini("CANPortSWTransceiverType1")})
             SelectPort("CAN0")
             SelectPort("CAN1")
@@ -223,7 +209,7 @@ Public Class GARVIDEXTabTests
             Assert.EndsWith(";00 60", Ini("LINBaudRate_GARVIDEX4232"))
             M = Mark()
             P.Ui(Sub() G.btnPortUpdate.PerformClick())
-            Assert.True(DeviceGot(M, "RX 54 50 0A 00 60"))
+            Assert.True(P.DeviceGot(M, "RX 54 50 0A 00 60"))
             P.Ui(Sub() G.cbPortEnabled.Checked = False)
             Assert.True(ProgramFixture.WaitFor(Function() Ini("LINEnabled2") = "False"))
         Finally
@@ -239,7 +225,7 @@ Public Class GARVIDEXTabTests
                      G.rbHS.PerformClick()
                  End Sub)
             SelectPort("CAN0")
-            Disconnect()
+            P.Disconnect()
         End Try
         Assert.True(ProgramFixture.WaitFor(Function() Ini("LINEnabled2") = "True" AndAlso Ini("CANPortType1") = "HS"))
     End Sub
@@ -251,13 +237,13 @@ Public Class GARVIDEXTabTests
         Try
             Dim M = Mark()
             P.Ui(Sub() G.rbRelayOn.PerformClick())
-            Assert.True(DeviceGot(M, "RX 53 05 01 00"))
+            Assert.True(P.DeviceGot(M, "RX 53 05 01 00"))
             Assert.Equal("On", Ini("Relay.State"))
             P.Ui(Sub() G.rbRelayOff.PerformClick())
-            Assert.True(DeviceGot(M, "RX 53 05 00 00"))
+            Assert.True(P.DeviceGot(M, "RX 53 05 00 00"))
             Assert.Equal("Off", Ini("Relay.State"))
         Finally
-            Disconnect()
+            P.Disconnect()
         End Try
     End Sub
 
@@ -275,14 +261,14 @@ Public Class GARVIDEXTabTests
                      G.tbSendMessage.Text = "f1a5"
                      G.btnSend.PerformClick()
                  End Sub)
-            Assert.True(DeviceGot(M, "TX 91 12"))
+            Assert.True(P.DeviceGot(M, "TX 91 12"))
             Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() Enumerable.Range(0, Sheet.RowCount).Any(Function(r) Sheet.GetText(r, 5) = "Rcv" AndAlso Sheet.GetText(r, 9) = "91"))))
             Assert.True(P.Ui(Function() Enumerable.Range(0, Sheet.RowCount).Any(Function(r) Sheet.GetText(r, 5) = "Xmit" AndAlso Sheet.GetText(r, 9) = "F1" AndAlso Sheet.GetText(r, 10) = "A5")))
             P.Ui(Sub()
                      G.cbDiagnosticCOMMsg.SelectedIndex = G.cbDiagnosticCOMMsg.Items.IndexOf("Request model number")
                      G.btnSend.PerformClick()
                  End Sub)
-            Assert.True(DeviceGot(M, "RX B1 03"))
+            Assert.True(P.DeviceGot(M, "RX B1 03"))
             M = Mark()
             P.Ui(Sub()
                      G.tbSendMessage.Text = "B1 0"
@@ -312,7 +298,7 @@ Public Class GARVIDEXTabTests
                      Leave(G.tbCommandsInBetweenTime)
                      G.cbDisplayCOMEnabled.Checked = False
                  End Sub)
-            Disconnect()
+            P.Disconnect()
         End Try
     End Sub
 
@@ -331,9 +317,9 @@ Public Class GARVIDEXTabTests
                      G.tbDwnFilename.Text = Good
                      G.btnSendDwnFile.PerformClick()
                  End Sub)
-            Assert.True(DeviceGot(M, "RX F1 A5"))
-            Assert.True(DeviceGot(M, "RX B1 03"))
-            Assert.True(DeviceGot(M, "RX B1 04"))
+            Assert.True(P.DeviceGot(M, "RX F1 A5"))
+            Assert.True(P.DeviceGot(M, "RX B1 03"))
+            Assert.True(P.DeviceGot(M, "RX B1 04"))
             Assert.Equal(TesterParameters.TextGood, P.Ui(Function() G.tbDwnFilename.BackColor))
             Dim Before = Directory.GetFiles(Folder, "DiagnosticAVTCMDMsgsErrors_*.~sv")
             P.Ui(Sub()
@@ -347,7 +333,7 @@ Public Class GARVIDEXTabTests
             KillStarted(Path.GetFileName(Errors))
             File.Delete(Errors)
         Finally
-            Disconnect()
+            P.Disconnect()
             File.Delete(Good)
             File.Delete(Bad)
         End Try
@@ -360,7 +346,7 @@ Public Class GARVIDEXTabTests
         Dim LogFolder = Path.Combine(Folder, G.Info.AVTCMDLogFileFolder)
         Assert.True(P.Ui(Function() G.cbLogGARVIDEXCommandMessages.Checked))
         Connect()
-        Disconnect()
+        P.Disconnect()
         Dim Logs = Directory.GetFiles(LogFolder, "*GARVIDEX0_0_AVTCMDMessages_Log_.csv")
         Assert.Contains(Logs, Function(f) File.ReadAllText(f).Contains(",F1 A5 ,Reset GARVIDEX Device"))
         P.Ui(Sub() G.btnOpenFolder.PerformClick())

@@ -251,7 +251,7 @@ Public Class LibraryTests
                 .ConnectOnPowerup = False
                 .ConnectOnPowerupTime = 10
                 .GARVIDEX(0, 0).PowerUpAttempedFlg = False
-                Disconnect()
+                P.Disconnect()
             End Try
             Assert.False(.CheckIfNetworkIsConnected(-1))
         End With
@@ -305,7 +305,7 @@ Public Class LibraryTests
     <Fact>
     Public Sub J26_SignalTablesSetEncodeAndRunPeriodicMessages()
         LoadSignalTables()
-        Connect()
+        P.Connect()
         Try
             With ClassGARVIDEX.ClassCOMHandler.DBConfiguration
                 Dim Speed = .FindCANSignalArrayIdxByPortNameMessageNameAndSignalName(0, "CAN0", "body", "SPEED")
@@ -316,23 +316,23 @@ Public Class LibraryTests
                 Dim M = Mark()
                 .UpdateGARVIDEXPeriodicsUsingCANMsgSignalsArrayAndCANSignalsArrayIdx(0, TestForm.PIF.GARVIDEX.GARVIDEXClass, Mode, True, False, True, ClassGARVIDEX.RcvAndXmitMsgTypes.TestThreadSignals)
                 Assert.Equal("0C 00 02 01 23 B9 04 02 00 00 00 00 00", .CANMsgSignalsArray(0, 0).Msg.Xmit.DataEncoded.Trim)
-                Assert.True(DeviceGot(M, "RX 7D 18 00 02 01 23 B9 04 02 00 00 00 00 00"))
-                Assert.True(DeviceGot(M, "RX 75 1B 00 02 00 64"))
-                Assert.True(DeviceGot(M, "RX 74 1A 00 02 01"))
+                Assert.True(P.DeviceGot(M, "RX 7D 18 00 02 01 23 B9 04 02 00 00 00 00 00"))
+                Assert.True(P.DeviceGot(M, "RX 75 1B 00 02 00 64"))
+                Assert.True(P.DeviceGot(M, "RX 74 1A 00 02 01"))
                 .UpdateGARVIDEXPeriodicsUsingCANMsgSignalsArrayAndCANSignalsArrayIdx(0, TestForm.PIF.GARVIDEX.GARVIDEXClass, Mode, False, False, False, ClassGARVIDEX.RcvAndXmitMsgTypes.TestThreadSignals)
-                Assert.True(DeviceGot(M, "RX 74 1A 00 02 00"))
+                Assert.True(P.DeviceGot(M, "RX 74 1A 00 02 00"))
                 Dim Heat = .FindLINSignalArrayIdxByPortNameMessageNameAndSignalName(0, "LIN0", "Seat", "Heat")
                 .UpdateLINSignalsArrayUsingSetValue(0, Heat, "Seat", "3")
                 M = Mark()
                 .UpdateGARVIDEXPeriodicsUsingLINMsgSignalsArrayAndLINSignalsArrayIdx(0, TestForm.PIF.GARVIDEX.GARVIDEXClass, Heat, True, False, True, ClassGARVIDEX.RcvAndXmitMsgTypes.TestThreadSignals)
-                Assert.True(DeviceGot(M, "RX 77 18 07 01 01 61 03 00"))
-                Assert.True(DeviceGot(M, "RX 75 1B 07 01 00 32"))
-                Assert.True(DeviceGot(M, "RX 74 1A 07 01 01"))
+                Assert.True(P.DeviceGot(M, "RX 77 18 07 01 01 61 03 00"))
+                Assert.True(P.DeviceGot(M, "RX 75 1B 07 01 00 32"))
+                Assert.True(P.DeviceGot(M, "RX 74 1A 07 01 01"))
                 .UpdateGARVIDEXPeriodicsUsingLINMsgSignalsArrayAndLINSignalsArrayIdx(0, TestForm.PIF.GARVIDEX.GARVIDEXClass, Heat, False, False, False, ClassGARVIDEX.RcvAndXmitMsgTypes.TestThreadSignals)
-                Assert.True(DeviceGot(M, "RX 74 1A 07 01 00"))
+                Assert.True(P.DeviceGot(M, "RX 74 1A 07 01 00"))
             End With
         Finally
-            Disconnect()
+            P.Disconnect()
         End Try
     End Sub
 
@@ -366,7 +366,7 @@ Public Class LibraryTests
             Assert.Equal({0, 0}, {Row, MsgIdx})
             Assert.Equal("03 22 F1 90 00 00 00 00", ConvertBytestoString(.CANMsgCommandsArray(0, 0).Msg.Xmit.DataBytes, True).Trim)
             Assert.Equal("0C 00 02 07 E0 03 22 F1 90 00 00 00 00", .CANMsgCommandsArray(0, 0).Msg.Xmit.DataEncoded.Trim)
-            Connect()
+            P.Connect()
             Try
                 Dim Snd As New ClassGARVIDEX.ClassCOMMessage(0) With {.Msg = ClassGARVIDEX.ClassCOMHandler.DBConfiguration.CANMsgCommandsArray(0, 0).Msg}
                 With ClassGARVIDEX.Configuration.GARVIDEX(0, 0).CAN(Snd.Msg.GARVIDEX.Port.Idx)
@@ -383,7 +383,7 @@ Public Class LibraryTests
                 Assert.Equal("61840", .CANCommandsArray(0, 0).Commands.Rcv.Value.Actual)
                 Assert.Equal(ClassGARVIDEX.ValueStruct.ErrorTypes.None, .CANCommandsArray(0, 0).Commands.Rcv.Value._Error.Type)
             Finally
-                Disconnect()
+                P.Disconnect()
             End Try
         End With
     End Sub
@@ -413,22 +413,4 @@ Public Class LibraryTests
     Private Function Mark() As Integer
         Return P.DeviceOutput().Length
     End Function
-
-    Private Function DeviceGot(Mark As Integer, Text As String) As Boolean
-        Return ProgramFixture.WaitFor(Function() P.DeviceOutput().Substring(Mark).Contains(Text), 10)
-    End Function
-
-    Private Sub Connect()
-        P.Ui(Sub() G.btnNetworkState.PerformClick())
-        Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() G.lblNetworkState.Text) = "Connected", 30))
-        With ClassGARVIDEX.Configuration.GARVIDEX(0, 0)
-            Assert.True(ProgramFixture.WaitFor(Function() .InitializedFlg AndAlso Not .IsInitializingFlg AndAlso .CommandsToSend.Count = 0, 30))
-        End With
-    End Sub
-
-    Private Sub Disconnect()
-        If P.Ui(Function() G.lblNetworkState.Text) <> "Connected" Then Return
-        P.Ui(Sub() G.btnNetworkState.PerformClick())
-        Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() G.lblNetworkState.Text) = "Disconnected", 30))
-    End Sub
 End Class

@@ -85,6 +85,37 @@ Public Class ProgramFixture
         End SyncLock
     End Function
 
+    ''' <summary>Whether the device printed Text after position From of its output.</summary>
+    Public Function DeviceGot(From As Integer, Text As String, Optional Seconds As Double = 15) As Boolean
+        Return WaitFor(Function() DeviceOutput().Substring(From).Contains(Text), Seconds)
+    End Function
+
+    ''' <summary>
+    ''' The GARVIDEX tab's network button as a user presses it (it takes the click only while its tab
+    ''' is shown); waits until the device is connected and, with SendOnConnect, initialized.
+    ''' </summary>
+    Public Sub Connect()
+        Dim G = TestForm.PIF.GARVIDEX.GARVIDEXControl
+        Ui(Sub()
+               Form.tcTestForm.SelectedIndex = 0
+               G.btnNetworkState.PerformClick()
+           End Sub)
+        Assert.True(WaitFor(Function() Ui(Function() G.lblNetworkState.Text = "Connected" AndAlso G.btnNetworkState.Text = "Disconnect"), 30))
+        With ClassGARVIDEX.Configuration.GARVIDEX(0, 0)
+            Assert.True(WaitFor(Function() .InitializedFlg AndAlso Not .IsInitializingFlg AndAlso .CommandsToSend.Count = 0, 30))
+        End With
+    End Sub
+
+    Public Sub Disconnect()
+        Dim G = TestForm.PIF.GARVIDEX.GARVIDEXControl
+        If Ui(Function() G.lblNetworkState.Text) <> "Connected" Then Return
+        Ui(Sub()
+               Form.tcTestForm.SelectedIndex = 0
+               G.btnNetworkState.PerformClick()
+           End Sub)
+        Assert.True(WaitFor(Function() Ui(Function() G.lblNetworkState.Text) = "Disconnected", 30))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             Ui(Sub() Form.Close())
