@@ -43,7 +43,7 @@ Public Class StartTests
     ''' </summary>
     <Fact>
     Public Sub FileExitEndsTheProcessAndSavesTheSettings()
-        Dim Folder = Path.Combine(Path.GetTempPath(), "SoldaBexExit")
+        Dim Folder = Path.Combine(Path.GetTempPath(), "SoldaBexExit" & Process.GetCurrentProcess().Id)
         If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
         Directory.CreateDirectory(Folder)
         For Each FileName In Directory.GetFiles(".").Where(Function(f) f.EndsWith(".dll") OrElse f.EndsWith(".exe") OrElse f.EndsWith(".config") OrElse f.EndsWith(".ini"))
@@ -65,6 +65,7 @@ Public Class StartTests
             Assert.True(File.Exists(Path.Combine(Folder, "GARVIDEXControlConfig.ini")))
         Finally
             If Not Program.HasExited Then Program.Kill()
+            Directory.Delete(Folder, True)
         End Try
     End Sub
 
