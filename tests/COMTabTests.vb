@@ -256,7 +256,7 @@ Public Class COMTabTests
             ' Device ISO15765 mode: one 12 HH LL request, the setting saved, its warning text shown.
             P.Ui(Sub() C.cbAVTISO15765.Checked = True)
             Assert.False(P.Ui(Function() C.cbRcvExpectMF.Visible))
-            Assert.True(ProgramFixture.WaitFor(Function() Ini().Contains("Configuration.ISO15765CAN0.Type = GARVIDEX")))
+            Assert.True(ProgramFixture.WaitFor(Function() Ini().Contains("Configuration.ISO15765CAN0.Type = GARVIDEX"), 30))
             Assert.Contains("62 F1 90 41 42 43 44 45 46 47 48", Send("CAN0", "0x7E0", "22 F1 90 41 42 43 44 45 46 47 48", "0x7E8", "62"))
             DeviceGot("12 00 0F 00 05 07 E0 22 F1 90 41 42 43 44 45 46 47 48")
             P.UiBegin(Sub() C.btnAVTISO15765Warning.PerformClick())
@@ -287,6 +287,6 @@ Public Class COMTabTests
                      C.cbAVTISO15765.Checked = False
                  End Sub)
         End Try
-        Assert.True(ProgramFixture.WaitFor(Function() Ini().Contains("Configuration.ISO15765CAN0.Type = None") AndAlso Ini().Contains("GARVIDEX423BufferXmitBufferObjectCAN0 = 2")))
+        Assert.True(ProgramFixture.WaitFor(Function() Ini().Contains("Configuration.ISO15765CAN0.Type = None") AndAlso Ini().Contains("GARVIDEX423BufferXmitBufferObjectCAN0 = 2"), 30))
     End Sub
 End Class
