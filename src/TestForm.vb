@@ -59,7 +59,6 @@ Public Class TestForm
     End Structure
 #End Region
 
-    Private ReadOnly AppLog As ApplicationLogControl
     Private ConnectionTask As Tasks.Task
 
     Public Sub New()
@@ -72,7 +71,7 @@ Public Class TestForm
         ClassFileHandlerForLogs.SetupLogDimensions()
 
         ' The log's handle must exist before worker threads report through it.
-        AppLog = New ApplicationLogControl With {.Dock = DockStyle.Fill}
+        Dim AppLog As New ApplicationLogControl With {.Dock = DockStyle.Fill}
         tpApplicationLog.Controls.Add(AppLog)
         AppLog.CreateControl()
         TestInfo.LogApplicationError = New ClassErrorLog(AppLog)
