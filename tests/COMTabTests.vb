@@ -60,6 +60,22 @@ Public Class COMTabTests
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Box, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>
+    ''' Log to Folder as the user clicks it, with a folder remembered from before (the dialog opens
+    ''' there; without one it starts at "C:\", which Mono does not have).
+    ''' </summary>
+    Private Function OpenLogDialog() As Form
+        COMAVTControl.Configuration.LogFolderName = Path.GetTempPath().TrimEnd("/"c)
+        COMAVTControl.Configuration.LogFilename = "j16"
+        P.UiBegin(Sub() UserClick(C.cbLogToFolder))
+        Return P.WaitForWindow("Select Log Folder")
+    End Function
+
+    Private Sub SaveInLogDialog(Dialog As Form, FileName As String)
+        P.Ui(Sub() Dialog.Controls.OfType(Of ComboBox).First(Function(b) b.GetType Is GetType(ComboBox) AndAlso Not b.Text.StartsWith("csv")).Text = FileName)
+        P.UiBegin(Sub() Dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick())
+    End Sub
+
     Private Sub CloseBox(Title As String)
         Dim Box = P.WaitForWindow(Title)
         Assert.NotNull(Box)
@@ -154,12 +170,7 @@ Public Class COMTabTests
         Dim Saved = COMAVTControl.Configuration
         Directory.CreateDirectory(Folder)
         Try
-            P.UiBegin(Sub() UserClick(C.cbLogToFolder))
-            Dim Dialog = P.WaitForWindow("Select Log Folder")
-            P.Ui(Sub()
-                     Dialog.Controls.OfType(Of ComboBox).First(Function(b) b.GetType Is GetType(ComboBox) AndAlso Not b.Text.StartsWith("csv")).Text = Path.Combine(Folder, "j16.csv")
-                     Dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
-                 End Sub)
+            SaveInLogDialog(OpenLogDialog(), Path.Combine(Folder, "j16.csv"))
             Assert.True(ProgramFixture.WaitFor(Function() Directory.GetFiles(Folder).Length = 1))
             Send("CAN0", "0x7E0", "02 10 03", "0x7E8", "50 03")
             Send("CAN1", "0x7E1", "02 10 02", "0x7E9", "50 02")
@@ -181,16 +192,14 @@ Public Class COMTabTests
 
     <Fact>
     Public Sub J16_TheDriveRootCancelAndLowDriveSpaceLogNothing()
-        P.UiBegin(Sub() UserClick(C.cbLogToFolder))
-        Dim Dialog = P.WaitForWindow("Select Log Folder")
-        P.Ui(Sub()
-                 Dialog.Controls.OfType(Of ComboBox).First(Function(b) b.GetType Is GetType(ComboBox) AndAlso Not b.Text.StartsWith("csv")).Text = "/j16root.csv"
-                 Dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
-             End Sub)
+        Dim Saved = COMAVTControl.Configuration
+        SaveInLogDialog(OpenLogDialog(), "/j16root.csv")
         CloseBox("Invalid Folder!")
         P.CloseWindow(P.WaitForWindow("Select Log Folder"), DialogResult.Cancel)
         Assert.False(File.Exists("/j16root_000000001.csv"))
         P.Ui(Sub() C.cbLogToFolder.Checked = False)
+        COMAVTControl.Configuration.LogFolderName = Saved.LogFolderName
+        COMAVTControl.Configuration.LogFilename = Saved.LogFilename
 
         Dim LowLimit = TestForm.TestInfo.DriveSpace.LowLimit
         TestForm.TestInfo.DriveSpace.LowLimit = 1.0E+15
