@@ -869,6 +869,7 @@ Public Class ClassFileHandlerForLogs
                             TesterCOMLogs(DUTIdx, LogIdx).FileOpenedFlg = False
                         End SyncLock
                     End If
+                    Return True
 
             End Select
         Catch ex As Exception

@@ -158,6 +158,8 @@ Partial Public Class ClassGARVIDEX
                                     MsgMatched = False
                                 ElseIf FixedData.Trim = CANMsgCommandsArray(DUTIdx, CANMsgCommandsArrayIdx).Msg.Rcv.Data.Actual.Substring(0, FixedData.Length) Then
                                     MsgMatched = True
+                                Else
+                                    MsgMatched = False
                                 End If
 
                                 ' The received BRS/EDL flags are copied onto the command whether
@@ -342,6 +344,8 @@ Partial Public Class ClassGARVIDEX
                                     MsgMatched = False
                                 ElseIf FixedData.Trim = Extra_CANMsgCommandsArray(DUTIdx, Extra_CANMsgCommandsArrayIdx).Msg.Rcv.Data.Actual.Substring(0, FixedData.Length) Then
                                     MsgMatched = True
+                                Else
+                                    MsgMatched = False
                                 End If
 
                                 DecodeByBitResult = False

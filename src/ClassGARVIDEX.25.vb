@@ -558,7 +558,7 @@ FunctionExit:
             ''' by OffsetOfDUTIdx. No command is queued here for counter or CRC functions. An
             ''' exception is reported as -3642.
             ''' </summary>
-            Public Function DisableCANPeriodicMsgByIdx(ByVal GARVIDEX As GARVIDEXParametersStruct) As ErrorCode
+            Public Function DisableCANPeriodicMsgByIdx(ByRef GARVIDEX As GARVIDEXParametersStruct) As ErrorCode
                 Const SubRoutine As String = "DisableCANPeriodicMsgByIdx"
                 Dim Data As Byte() = Nothing
                 Dim DataSize As Integer = 0

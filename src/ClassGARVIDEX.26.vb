@@ -140,7 +140,7 @@ CleanUp:
             ''' Queues only the disable command. If the model has no such command, nothing is queued
             ''' and Code stays 0, yet Enabled is still cleared.
             ''' </summary>
-            Public Function DisableLINPeriodicMsgByIdx(GARVIDEX As GARVIDEXParametersStruct) As ErrorCode                              '9-11-2014
+            Public Function DisableLINPeriodicMsgByIdx(ByRef GARVIDEX As GARVIDEXParametersStruct) As ErrorCode                              '9-11-2014
                 Dim SubName As String = "DisableLINPeriodicMsgByIdx"
                 Dim sendBytes() As Byte = Nothing
                 Dim subNoOfBytesToSend As Integer = 0

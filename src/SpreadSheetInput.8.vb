@@ -256,7 +256,7 @@ Partial Public Class SpreadSheetInput
             Else
                 ' Only numeric or custom-format cells are reformatted. str carries the message
                 ' shown on the cell.
-                If Info.InputArray.Edit.Array.Cells(Info.EditMode_Row, Info.EditMode_Column).Text.FormatStyle.IsNumericValue OrElse Info.InputArray.Edit.Array.Cells(Info.EditMode_Row, Info.EditMode_Column).Text.FormatStyle.Custom.Length > 0 Then
+                If Info.InputArray.Edit.Array.Cells(Info.EditMode_Row, Info.EditMode_Column).Text.FormatStyle.IsNumericValue OrElse Len(Info.InputArray.Edit.Array.Cells(Info.EditMode_Row, Info.EditMode_Column).Text.FormatStyle.Custom) > 0 Then
                     text = EditSpread.Sheets(0).Cells(Info.EditMode_Row, Info.EditMode_Column).Text
 
                     text = ApplyFormatStyle(text, Info.InputArray.Edit.Array.Cells(Info.EditMode_Row, Info.EditMode_Column).Text.FormatStyle, str)

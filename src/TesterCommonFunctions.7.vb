@@ -525,11 +525,11 @@ Partial Module TesterCommonFunctions
                 For idx As Integer = 0 To InputArray.Length - 1
                     InputArray(idx) = InputArray(idx).Trim
 
-                    If InputArray(idx).Contains(vbCrLf) Then
+                    If InputArray(idx).Contains(Environment.NewLine) Then
                         NewLineDetected = True
                         ' "L" is not a hex digit, so it works as a separator between the pieces on
-                        ' either side of the CRLF.
-                        InputArray(idx) = InputArray(idx).Replace(vbCrLf, "L")
+                        ' either side of the line break.
+                        InputArray(idx) = InputArray(idx).Replace(Environment.NewLine, "L")
                         SubInputArray = InputArray(idx).Split("L"c)
 
                         For idx2 As Integer = 0 To SubInputArray.Length - 1
@@ -550,7 +550,7 @@ Partial Module TesterCommonFunctions
                             End If
 
                             ' Only one line break is written per token, right after its first
-                            ' piece, however many CRLFs the token holds.
+                            ' piece, however many line breaks the token holds.
                             If NewLineDetected AndAlso Not RemoveCRLF Then
                                 NewLineDetected = False
                                 ReturnValue &= vbCrLf

@@ -5,7 +5,7 @@
 Public Class TextEditor
     ''' <summary>Only hex digits and spaces can be typed.</summary>
     Public HexValuesOnly As Boolean
-    ''' <summary>0 means no limit.</summary>
+    ''' <summary>The most bytes (two hex digits each) that can be typed; 0 means no limit.</summary>
     Public MaxLength As Integer
     ''' <summary>Use the size and position given below instead of the window's own.</summary>
     Public DoNotUseMySettings As Boolean
@@ -17,7 +17,6 @@ Public Class TextEditor
     Public TextEditorLeft As Integer
 
     Private Sub TextEditor_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        tbTextEditor.MaxLength = If(MaxLength > 0, MaxLength, Integer.MaxValue)
         Font_Button.Visible = Not HideFontButton
         Cancel_Button.Visible = Not HideCancelButton
         If DoNotUseMySettings Then
@@ -44,7 +43,9 @@ Public Class TextEditor
     End Sub
 
     Private Sub tbTextEditor_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tbTextEditor.KeyPress
-        If HexValuesOnly AndAlso Not (Char.IsControl(e.KeyChar) OrElse e.KeyChar = " "c OrElse Uri.IsHexDigit(e.KeyChar)) Then
+        Dim Digits = tbTextEditor.Text.Count(AddressOf Uri.IsHexDigit) - tbTextEditor.SelectedText.Count(AddressOf Uri.IsHexDigit)
+        If HexValuesOnly AndAlso Not (Char.IsControl(e.KeyChar) OrElse e.KeyChar = " "c OrElse Uri.IsHexDigit(e.KeyChar)) OrElse
+            MaxLength > 0 AndAlso Uri.IsHexDigit(e.KeyChar) AndAlso Digits >= 2 * MaxLength Then
             e.Handled = True
         End If
     End Sub

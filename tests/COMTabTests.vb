@@ -221,6 +221,7 @@ Public Class COMTabTests
                                                                              C.btnToFloat.PerformClick()
                                                                              Return C.tbFloatNumber.Text
                                                                          End Function)
+        P.Ui(Sub() C.cbRemoveCRLF.Checked = False)
         Try
             Send("CAN0", "0x7E0", "05 22 3F 80 00 00", "0x7E8", "62 3F 80")
             Assert.Equal("1", ToFloat("2", False))
@@ -231,9 +232,41 @@ Public Class COMTabTests
             Send("CAN0", "0x7E0", "06 22 48 49 21 7E 41", "0x7E8", "62 48")
             P.Ui(Sub() C.btnConvertASCII.PerformClick())
             Assert.Contains("To ASCII --------- 8 (0x8) Bytes ---------" & Environment.NewLine & Environment.NewLine & "<0x06>bHI!~A<0xAA>", P.Ui(Function() C.tbRcvMessage.Text))
+            ' Two lines of replies: each byte is decoded on its own, and Remove CR/LF takes the line break out.
+            Dim Lines = "d0 d1 d2 d3 d4 d5 d6 d7 Total Len = 11 (0xB)" & Environment.NewLine & "07 62 4F 4B 31 32 33 34" & Environment.NewLine & "48 49 21"
+            For Each RemoveCRLF In {True, False}
+                P.Ui(Sub()
+                         C.tbRcvMessage.Text = Lines
+                         C.cbRemoveCRLF.Checked = RemoveCRLF
+                         C.btnConvertASCII.PerformClick()
+                     End Sub)
+                Assert.EndsWith("<0x07>bOK1234" & If(RemoveCRLF, "", vbCrLf) & "HI!" & Environment.NewLine, P.Ui(Function() C.tbRcvMessage.Text))
+            Next
         Finally
             ToFloat("0", False)
         End Try
+    End Sub
+
+    ' J20: Ctrl+click on the send box opens the text editor, which takes hex up to the port's frame
+    ' (8 bytes for LIN); OK returns the text, Cancel keeps the old one.
+    <Fact>
+    Public Sub J20_CtrlClickEditsTheMessageInTheTextEditor()
+        P.Ui(Sub()
+                 C.cbCOMPortName.SelectedItem = "LIN0"
+                 C.tbSendMessage.Text = "11 22 33"
+             End Sub)
+        For Each Button In {"Cancel", "OK"}
+            ProgramFixture.Xdotool("keydown ctrl")
+            P.UiBegin(Sub() GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(C.tbSendMessage, {EventArgs.Empty}))
+            Dim Editor = CType(P.WaitForWindow("Edit - SendMessage"), TextEditor)
+            ProgramFixture.Xdotool("keyup ctrl")
+            Assert.NotNull(Editor)
+            P.Ui(Sub() Editor.tbTextEditor.Select(Editor.tbTextEditor.TextLength, 0))
+            ProgramFixture.Xdotool("type --delay 30 "" 44 55 66 77 88 99 xy""")
+            Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() Editor.tbTextEditor.Text).Trim = "11 22 33 44 55 66 77 88", 5), P.Ui(Function() Editor.tbTextEditor.Text))
+            P.Ui(Sub() If Button = "OK" Then Editor.OK_Button.PerformClick() Else Editor.Cancel_Button.PerformClick())
+            Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() C.tbSendMessage.Text) = If(Button = "OK", "11 22 33 44 55 66 77 88", "11 22 33"), 5))
+        Next
     End Sub
 
     <Fact>

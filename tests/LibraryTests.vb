@@ -232,6 +232,8 @@ Public Class LibraryTests
         Assert.True(ClassFileHandlerForLogs.OpenFile(0, 0, T, Folder, "DUT1_", "csv", True, True, False, ""))
         Assert.Equal(Folder & "DUT1_000000003.csv", ClassFileHandlerForLogs.GetCurrentFilePathAndFullFileName(0, 0, T))
         Assert.True(ClassFileHandlerForLogs.CloseFile(0, 0, T))
+        Assert.True(ClassFileHandlerForLogs.OpenFile(0, 0, ClassFileHandlerForLogs.LogFileTypes.TesterCOM_, Folder, "COM_", "csv", True, True, False, ""))
+        Assert.True(ClassFileHandlerForLogs.CloseFile(0, 0, ClassFileHandlerForLogs.LogFileTypes.TesterCOM_))
         Assert.False(ClassFileHandlerForLogs.OpenFile(0, 0, 99, Folder, "x", "csv", True, True, False, ""))
     End Sub
 
@@ -321,6 +323,7 @@ Public Class LibraryTests
                 Assert.True(P.DeviceGot(M, "RX 74 1A 00 02 01"))
                 .UpdateGARVIDEXPeriodicsUsingCANMsgSignalsArrayAndCANSignalsArrayIdx(0, TestForm.PIF.GARVIDEX.GARVIDEXClass, Mode, False, False, False, ClassGARVIDEX.RcvAndXmitMsgTypes.TestThreadSignals)
                 Assert.True(P.DeviceGot(M, "RX 74 1A 00 02 00"))
+                Assert.False(.CANMsgSignalsArray(0, 0).Msg.GARVIDEX.Enabled)
                 Dim Heat = .FindLINSignalArrayIdxByPortNameMessageNameAndSignalName(0, "LIN0", "Seat", "Heat")
                 .UpdateLINSignalsArrayUsingSetValue(0, Heat, "Seat", "3")
                 M = Mark()
@@ -330,6 +333,7 @@ Public Class LibraryTests
                 Assert.True(P.DeviceGot(M, "RX 74 1A 07 01 01"))
                 .UpdateGARVIDEXPeriodicsUsingLINMsgSignalsArrayAndLINSignalsArrayIdx(0, TestForm.PIF.GARVIDEX.GARVIDEXClass, Heat, False, False, False, ClassGARVIDEX.RcvAndXmitMsgTypes.TestThreadSignals)
                 Assert.True(P.DeviceGot(M, "RX 74 1A 07 01 00"))
+                Assert.False(.LINMsgSignalsArray(0, 0).Msg.GARVIDEX.Enabled)
             End With
         Finally
             P.Disconnect()
@@ -341,18 +345,21 @@ Public Class LibraryTests
     <Fact>
     Public Sub J26_CommandTableEncodesRequestAndDecodesTheReply()
         With ClassGARVIDEX.ClassCOMHandler.DBConfiguration
-            ReDim .CANCommandsArray(0, 0)
+            ReDim .CANCommandsArray(0, 1)
             ReDim .CANMsgCommandsArray(0, 0)
-            .CANCommandsArray1DimLen = 1 : .CANMsgCommandsArray1DimLen = 1
-            .CANCommandsArray(0, 0).Initialize(0)
-            With .CANCommandsArray(0, 0).Commands
-                .CommandName = "F190" : .MessageName = "ReadDID" : .GARVIDEX = PortOf("CAN0", 0)
-                .Xmit.Id = ClassGARVIDEX.ClassCOMHandler.DBConfiguration.GetCANIDUInt32("0x7E0", .Xmit.Id29Bit, .Xmit.IdHex, .Xmit.IdHexPadded)
-                .Xmit.DefinedinBytes = True : .Xmit.DLC = 8 : .Xmit.Start = 0 : .Xmit.Length = 4 : .Xmit.ByteOrder = "Intel" : .Xmit.EncodeAndDecodeType = 5 : .Xmit.Factor = 1
-                .Xmit.Value.Actual = "0x0322F190"
-                .Rcv.DefinedinBytes = True : .Rcv.FixedData = "03 62" : .Rcv.Start = 2 : .Rcv.Length = 2 : .Rcv.ByteOrder = "Intel" : .Rcv.EncodeAndDecodeType = 12
-                .Rcv.Factor = 1 : .Rcv.Min = 0 : .Rcv.Max = 65535 : .Rcv.Formula = "" : .Rcv.FixDecimalPlacesScaledString = ""
-            End With
+            .CANCommandsArray1DimLen = 2 : .CANMsgCommandsArray1DimLen = 1
+            ' The second row expects a negative reply, so the positive one does not match it.
+            For i = 0 To 1
+                .CANCommandsArray(0, i).Initialize(0)
+                With .CANCommandsArray(0, i).Commands
+                    .CommandName = If(i = 0, "F190", "Negative") : .MessageName = "ReadDID" : .GARVIDEX = PortOf("CAN0", 0)
+                    .Xmit.Id = ClassGARVIDEX.ClassCOMHandler.DBConfiguration.GetCANIDUInt32("0x7E0", .Xmit.Id29Bit, .Xmit.IdHex, .Xmit.IdHexPadded)
+                    .Xmit.DefinedinBytes = True : .Xmit.DLC = 8 : .Xmit.Start = 0 : .Xmit.Length = 4 : .Xmit.ByteOrder = "Intel" : .Xmit.EncodeAndDecodeType = 5 : .Xmit.Factor = 1
+                    .Xmit.Value.Actual = "0x0322F190"
+                    .Rcv.DefinedinBytes = True : .Rcv.FixedData = If(i = 0, "03 62", "03 7F") : .Rcv.Start = 2 : .Rcv.Length = 2 : .Rcv.ByteOrder = "Intel" : .Rcv.EncodeAndDecodeType = 12
+                    .Rcv.Factor = 1 : .Rcv.Min = 0 : .Rcv.Max = 65535 : .Rcv.Formula = "" : .Rcv.FixDecimalPlacesScaledString = ""
+                End With
+            Next
             .CANMsgCommandsArray(0, 0).Initialize(0)
             With .CANMsgCommandsArray(0, 0).Msg
                 .MessageName = "ReadDID" : .GARVIDEX = PortOf("CAN0", 0) : .Xmit.DLC = 8 : .Xmit.FixedData = "" : .Xmit.DataToEncodeInMsgFlg = True
@@ -382,6 +389,7 @@ Public Class LibraryTests
                 Assert.True(Res.Msg.Rcv.Actual.IdFixedDataResponseValidFlg AndAlso Res.Msg.Rcv.Actual.IdVariableDataResponseValidFlg)
                 Assert.Equal("61840", .CANCommandsArray(0, 0).Commands.Rcv.Value.Actual)
                 Assert.Equal(ClassGARVIDEX.ValueStruct.ErrorTypes.None, .CANCommandsArray(0, 0).Commands.Rcv.Value._Error.Type)
+                Assert.Equal(ClassGARVIDEX.ValueStruct.ErrorTypes.FixedDataMismatch, .CANCommandsArray(0, 1).Commands.Rcv.Value._Error.Type)
             Finally
                 P.Disconnect()
             End Try

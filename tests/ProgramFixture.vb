@@ -78,6 +78,15 @@ Public Class ProgramFixture
            End Sub)
     End Sub
 
+    ''' <summary>Keys and clicks as the user gives them, through the X server.</summary>
+    Public Shared Function Xdotool(Arguments As String) As String
+        Using Run = Process.Start(New ProcessStartInfo("xdotool", Arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim Output = Run.StandardOutput.ReadToEnd()
+            Run.WaitForExit()
+            Return Output
+        End Using
+    End Function
+
     ''' <summary>The lines the device stand-in has printed so far.</summary>
     Public Function DeviceOutput() As String
         SyncLock DeviceLines

@@ -118,6 +118,9 @@ Public Class SpreadSheetInputTests
                      P.Ui(Function() Enumerable.Range(0, 5).Select(Function(r) Sheet.GetCellType(r, 1).GetType.Name).ToArray()))
         Assert.IsType(Of CheckBoxCellType)(P.Ui(Function() Sheet.GetCellType(5, 0)))
         Assert.True(P.Ui(Function() M.info.SpreadInput.ContextMenuStrip1.Enabled AndAlso M.info.SpreadInput.CopyToolStripMenuItem1.Available))
+        ' A filler cell, which has no text settings, takes text like any other.
+        Type(M, 1, 2, "spare")
+        Assert.Equal("spare", P.Ui(Function() Sheet.GetText(1, 2)))
         Ok(M)
         Assert.True(Closed(M))
         Assert.Equal(0, P.Ui(Function() M.info.SpreadInput.Info.InputArray.Controls.ActivatedRow))

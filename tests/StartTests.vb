@@ -54,13 +54,13 @@ Public Class StartTests
         Try
             Dim Window = ""
             Assert.True(ProgramFixture.WaitFor(Function()
-                                                   Window = Xdotool("search --onlyvisible --pid " & Program.Id & " --name ""SoldaBex v""").Trim()
+                                                   Window = ProgramFixture.Xdotool("search --onlyvisible --pid " & Program.Id & " --name ""SoldaBex v""").Trim()
                                                    Return Window <> ""
                                                End Function, 60))
-            Xdotool("windowfocus --sync " & Window.Split(CChar(vbLf))(0))
-            Xdotool("key alt+f")
+            ProgramFixture.Xdotool("windowfocus --sync " & Window.Split(CChar(vbLf))(0))
+            ProgramFixture.Xdotool("key alt+f")
             Threading.Thread.Sleep(500)
-            Xdotool("key x")
+            ProgramFixture.Xdotool("key x")
             Assert.True(Program.WaitForExit(30000))
             Assert.True(File.Exists(Path.Combine(Folder, "GARVIDEXControlConfig.ini")))
         Finally
@@ -68,12 +68,4 @@ Public Class StartTests
             Directory.Delete(Folder, True)
         End Try
     End Sub
-
-    Private Shared Function Xdotool(Arguments As String) As String
-        Using Run = Process.Start(New ProcessStartInfo("xdotool", Arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Dim Output = Run.StandardOutput.ReadToEnd()
-            Run.WaitForExit()
-            Return Output
-        End Using
-    End Function
 End Class
