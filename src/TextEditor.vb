@@ -43,9 +43,10 @@ Public Class TextEditor
     End Sub
 
     Private Sub tbTextEditor_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tbTextEditor.KeyPress
-        Dim Digits = tbTextEditor.Text.Count(AddressOf Uri.IsHexDigit) - tbTextEditor.SelectedText.Count(AddressOf Uri.IsHexDigit)
+        ' The digits are counted only when a limit is set and a digit is typed.
         If HexValuesOnly AndAlso Not (Char.IsControl(e.KeyChar) OrElse e.KeyChar = " "c OrElse Uri.IsHexDigit(e.KeyChar)) OrElse
-            MaxLength > 0 AndAlso Uri.IsHexDigit(e.KeyChar) AndAlso Digits >= 2 * MaxLength Then
+            MaxLength > 0 AndAlso Uri.IsHexDigit(e.KeyChar) AndAlso
+            tbTextEditor.Text.Count(AddressOf Uri.IsHexDigit) - tbTextEditor.SelectedText.Count(AddressOf Uri.IsHexDigit) >= 2 * MaxLength Then
             e.Handled = True
         End If
     End Sub
