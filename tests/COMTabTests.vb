@@ -55,8 +55,8 @@ Public Class COMTabTests
         Assert.True(ProgramFixture.WaitFor(Function() P.DeviceOutput().Substring(Mark).Contains("RX " & Frame), 5), "Device did not get " & Frame & ":" & vbLf & P.DeviceOutput().Substring(Mark))
     End Sub
 
-    ''' <summary>A click as the mouse gives it: the check box toggles, then Click is raised.</summary>
-    Private Shared Sub UserClick(Box As CheckBox)
+    ''' <summary>A click as the mouse gives it: a check box toggles, then Click is raised.</summary>
+    Private Shared Sub UserClick(Box As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Box, {EventArgs.Empty})
     End Sub
 
@@ -257,7 +257,7 @@ Public Class COMTabTests
              End Sub)
         For Each Button In {"Cancel", "OK"}
             ProgramFixture.Xdotool("keydown ctrl")
-            P.UiBegin(Sub() GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(C.tbSendMessage, {EventArgs.Empty}))
+            P.UiBegin(Sub() UserClick(C.tbSendMessage))
             Dim Editor = CType(P.WaitForWindow("Edit - SendMessage"), TextEditor)
             ProgramFixture.Xdotool("keyup ctrl")
             Assert.NotNull(Editor)
