@@ -324,7 +324,7 @@ Public Class ApplicationLogControl
                 ' Rows are added in blocks: with RowCount 100 and CurrentApplicationLogRow 100,
                 ' 100 - 100 + 50 = 50 rows are added.
                 If CurrentApplicationLogRow >= ApplicationLogSpread.Sheets(0).RowCount Then
-                    ApplicationLogSpread.Sheets(0).AddRows(ApplicationLogSpread.Sheets(0).RowCount - 1, CurrentApplicationLogRow - ApplicationLogSpread.Sheets(0).RowCount + 50)
+                    ApplicationLogSpread.Sheets(0).AddRows(ApplicationLogSpread.Sheets(0).RowCount, CurrentApplicationLogRow - ApplicationLogSpread.Sheets(0).RowCount + 50)
                 End If
 
                 Col += 1
@@ -485,7 +485,7 @@ Public Class ApplicationLogControl
         Catch ex As Exception
             ErrorTitle = "Error: Exception"
             ErrorMessage = TesterCommonFunctions.ExceptionToString(ex)
-            Return False
+            Status = False
         End Try
 
         If Not IsNothing(sr) Then
@@ -514,7 +514,7 @@ Public Class ApplicationLogControl
 
         ' When the next row is past the end, 50 rows are added, e.g. 100 rows become 150.
         If ViewApplicationLogRow >= ApplicationLogSpread.Sheets(0).RowCount Then
-            ApplicationLogSpread.Sheets(0).AddRows(ApplicationLogSpread.Sheets(0).RowCount - 1, 50)
+            ApplicationLogSpread.Sheets(0).AddRows(ApplicationLogSpread.Sheets(0).RowCount, 50)
         End If
 
         EndBracket = hLine.IndexOf(",", tstart + 1)
@@ -620,9 +620,8 @@ Public Class ApplicationLogControl
     End Sub
 
     Private Sub ApplicationLogOpen_Click(sender As Object, e As EventArgs) Handles mnuOpen.Click
-        dlgOpenScript.InitialDirectory = "ApplicationLog"
-        ' Replaces the designer's Excel filter. The initial folder is relative to the working
-        ' directory.
+        dlgOpenScript.InitialDirectory = Application.StartupPath + "\ApplicationLog"
+        ' Replaces the designer's Excel filter.
         dlgOpenScript.Filter = "Comma-Delimited (*.csv) | *.csv"
         dlgOpenScript.FileName = ""
         dlgOpenScript.ShowDialog()
@@ -641,7 +640,7 @@ Public Class ApplicationLogControl
     Public Sub CopyCurrentAppLogtoTestDirectory(TestDirectory As String)
 
         Try
-            If ((System.IO.Directory.Exists("ApplicationLog")) AndAlso (System.IO.File.Exists(CurrentApplicationLogFileName)) AndAlso
+            If ((System.IO.Directory.Exists(Application.StartupPath + "\ApplicationLog")) AndAlso (System.IO.File.Exists(CurrentApplicationLogFileName)) AndAlso
                     (System.IO.Directory.Exists(TestDirectory))) Then
                 ' File.Copy does not overwrite. If a file of the same name is already in the test
                 ' folder, the exception is swallowed and the old file stays.
@@ -684,8 +683,7 @@ Public Class ApplicationLogControl
 
         Dim tstr As String
 
-        tstr = EditText.Replace("|", vbNewLine)
-        tstr = EditText.Replace(",", ";")
+        tstr = EditText
         TextEditor.tbTextEditor.ScrollBars = RichTextBoxScrollBars.ForcedBoth
         If TitleText.Length = 0 Then
             If TextReadOnly Then
@@ -709,8 +707,8 @@ Public Class ApplicationLogControl
             tstr = tstr.Replace(vbCr, "").Replace(vbLf, "|")
         End If
 
-        ' In read-only mode or on Cancel, the result is the input with commas turned into
-        ' semicolons, and the caller writes it back into the cell.
+        ' In read-only mode or on Cancel, the result is the input unchanged, and the caller
+        ' writes it back into the cell.
         Return tstr
 
     End Function
