@@ -205,7 +205,7 @@ Partial Public Class COMAVTControl
     End Sub
 
     Private Sub pCOMMsg_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pCOMMsg.Paint
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, SystemColors.ControlDark, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, pCOMMsg.ClientRectangle, SystemColors.ControlDark, ButtonBorderStyle.Solid)
     End Sub
 
     Public Sub DrawGroupBox(ByVal Box As GroupBox, ByVal g As Graphics, ByVal TextColor As Color, ByVal borderColor As Color)
@@ -235,6 +235,9 @@ Partial Public Class COMAVTControl
             ' when rect.X is 0.
             g.DrawLine(borderPen, New Point(rect.X, rect.Y), New Point(rect.X + textPos - 2, rect.Y))
             g.DrawLine(borderPen, New Point(rect.X + textPos + CInt(sz.Width) + 3, rect.Y), New Point(rect.X + rect.Width, rect.Y))
+            borderPen.Dispose()
+            borderBrush.Dispose()
+            textBrush.Dispose()
         End If
     End Sub
 
