@@ -27,7 +27,7 @@ Partial Public Class COMAVTControl
                     ' then one is added, so the count stays at 30000. At 29999 nothing is removed
                     ' and the count reaches 30000.
                     If DisplayCOMSpread.Sheets(0).RowCount > rtbCOMDisplayMaxLines Then
-                        DisplayCOMSpread.Sheets(0).Rows(0, 1).Remove()
+                        DisplayCOMSpread.Sheets(0).Rows(0).Remove()
                     End If
                     DisplayCOMSpread.ActiveSheet.RowCount = DisplayCOMSpread.ActiveSheet.RowCount + 1
                     Columns = SpreadRowFields.Length
@@ -62,7 +62,7 @@ Partial Public Class COMAVTControl
             If GARVIDEXExtraPortName.Trim.ToUpper = SpreadRowFields(4).Trim.ToUpper Then
 
                 If DisplayCOMSpread.Sheets(0).RowCount > rtbCOMDisplayMaxLines Then
-                    DisplayCOMSpread.Sheets(0).Rows(0, 1).Remove()
+                    DisplayCOMSpread.Sheets(0).Rows(0).Remove()
                 End If
                 DisplayCOMSpread.ActiveSheet.RowCount = DisplayCOMSpread.ActiveSheet.RowCount + 1
                 Columns = SpreadRowFields.Length
@@ -251,9 +251,9 @@ Partial Public Class COMAVTControl
             End If
         Next
 
-        If ClassGARVIDEX.Configuration.GARVIDEXExtraCnt > 0 Then
+        If ClassGARVIDEX.Configuration.GARVIDEXExtraCnt > 0 AndAlso _DUTidx >= ClassGARVIDEX.Configuration.GARVIDEXCnt Then
             ' Extra devices are indexed by _DUTidx minus GARVIDEXCnt. With GARVIDEXCnt 4 and _DUTidx 5, this
-            ' reads GARVIDEXExtra(1). When any extras exist, _DUTidx must be at least GARVIDEXCnt.
+            ' reads GARVIDEXExtra(1). Only a _DUTidx at or above GARVIDEXCnt denotes an extra device.
             If ClassGARVIDEX.Configuration.GARVIDEXExtra(_DUTidx - ClassGARVIDEX.Configuration.GARVIDEXCnt).DeviceStatusFlg Then
                 GARVIDEXParameters.Initialize(_DUTidx - ClassGARVIDEX.Configuration.GARVIDEXCnt)
                 SetDisplayCOMTraffic(GARVIDEXParameters.Idx, GARVIDEXParameters.OffsetOfDUTIdx, cbDisplayCOMEnabled.Checked)
@@ -430,7 +430,7 @@ Partial Public Class COMAVTControl
                 ' present, initialized, error-free, in use and enabled. Every configured port
                 ' still goes into both the list and the menu.
                 If ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).DeviceStatusFlg AndAlso ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).InitializedFlg AndAlso _
-                   ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).CAN(CANIdx).Use AndAlso Not ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, _GARVIDEXOffsetOfDUTIdx).ErrorFlg Then
+                   ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).CAN(CANIdx).Use AndAlso Not ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).ErrorFlg Then
                     If ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).CAN(CANIdx).Enabled Then
                         cbCOMPortName.Items.Add(ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).CAN(CANIdx).PortName.Trim)
                     Else
@@ -449,7 +449,7 @@ Partial Public Class COMAVTControl
 
             For LINIdx As Integer = 0 To ClassGARVIDEX.Configuration.NoOfLINPortsPerGARVIDEX - 1
                 If ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).DeviceStatusFlg AndAlso ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).InitializedFlg AndAlso _
-                   ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).LIN(LINIdx).Use AndAlso Not ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, _GARVIDEXOffsetOfDUTIdx).ErrorFlg Then
+                   ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).LIN(LINIdx).Use AndAlso Not ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).ErrorFlg Then
                     If ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).LIN(LINIdx).Enabled Then
                         cbCOMPortName.Items.Add(ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, GARVIDEXOffsetOfDUTIdx).LIN(LINIdx).PortName.Trim)
                     Else
