@@ -74,7 +74,7 @@ Partial Public Class COMAVTControl
         If (e.KeyCode = Keys.Enter) Or (e.KeyCode = Keys.Delete And e.Shift) Or (e.KeyCode = Keys.C And e.Control) Or _
                      (e.KeyCode = Keys.Up) Or (e.KeyCode = Keys.Down) Or (e.KeyCode = Keys.Left) Or (e.KeyCode = Keys.Right) Or _
                      (e.KeyCode = Keys.Home) Or (e.KeyCode = Keys.End) Or (e.KeyCode = Keys.Back) Or _
-                     (e.KeyCode = Keys.ShiftKey) Or (e.KeyCode = Keys.Delete) Then
+                     (e.KeyCode = Keys.ShiftKey) Or (e.KeyCode = Keys.ControlKey) Or (e.KeyCode = Keys.Delete) Then
 
             ' Port index 0 to 3 means a CAN port; any other value is validated as a LIN ID. Both
             ' lookups signal an invalid ID by returning UInt32.MaxValue.
@@ -139,7 +139,7 @@ Partial Public Class COMAVTControl
         If (e.KeyCode = Keys.Enter) Or (e.KeyCode = Keys.Delete And e.Shift) Or (e.KeyCode = Keys.C And e.Control) Or _
                      (e.KeyCode = Keys.Up) Or (e.KeyCode = Keys.Down) Or (e.KeyCode = Keys.Left) Or (e.KeyCode = Keys.Right) Or _
                      (e.KeyCode = Keys.Home) Or (e.KeyCode = Keys.End) Or (e.KeyCode = Keys.Back) Or _
-                     (e.KeyCode = Keys.ShiftKey) Or (e.KeyCode = Keys.Delete) Then
+                     (e.KeyCode = Keys.ShiftKey) Or (e.KeyCode = Keys.ControlKey) Or (e.KeyCode = Keys.Delete) Then
 
             ' Receive IDs are only validated for CAN ports. On a LIN port the back colour is left
             ' unchanged.
