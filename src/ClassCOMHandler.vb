@@ -156,6 +156,7 @@ Partial Public Class ClassGARVIDEX
                 End If
 
             Catch ex As Exception
+                System.Diagnostics.Trace.TraceError(ex.ToString())
             End Try
 
         End Sub
