@@ -63,7 +63,7 @@ Partial Public Class ClassGARVIDEX
                             If Not XmitFlg Then
                                 'Catch All Unexpected Messages
 
-                                If Not Configuration.GARVIDEXExtra(COMSND.Msg.GARVIDEX.Idx).CAN(0).RcvMsgIDList.Contains(COMSND.Msg.Rcv.Actual.Id) Then
+                                If Not Configuration.GARVIDEXExtra(0).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvMsgIDList.Contains(COMSND.Msg.Rcv.Actual.Id) Then
 
                                     Configuration.GARVIDEXExtra(0).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvMsgIDList.Add(COMSND.Msg.Rcv.Actual.Id)
 
@@ -178,7 +178,7 @@ Partial Public Class ClassGARVIDEX
                         If COMSND.Msg.Protect AndAlso Not LogProtectedItems Then
                             ' Receive-side masking follows the transmit rules, with the expected
                             ' FixedData as the readable prefix.
-                            If COMSND.Msg.PacketIdx = 0 AndAlso COMSND.Msg.Rcv.Expected.FixedData.Length > 0 Then
+                            If COMSND.Msg.PacketIdx = 0 AndAlso COMSND.Msg.Rcv.Expected.FixedData.Length > 0 AndAlso COMSND.Msg.Rcv.Data.Actual.Trim.Length >= COMSND.Msg.Rcv.Expected.FixedData.Length Then
                                 data.Append(COMSND.Msg.Rcv.Data.Actual.Trim.Substring(0, COMSND.Msg.Rcv.Expected.FixedData.Length))
                                 data.Append(" ")
                                 For i = 0 To COMSND.Msg.Rcv.Data.Actual.Replace(" ", "").Substring(COMSND.Msg.Rcv.Expected.FixedData.Replace(" ", "").Length).Length \ 2 - 1
@@ -446,8 +446,8 @@ Partial Public Class ClassGARVIDEX
                     Dim ComSnd As New ClassCOMMessage(Me._GARVIDEXIdx)
                     GetReceivePacketStillRcving = GetReceivePacket(ComSnd)
 
-                    ' For an extra-adapter handler the loop only reads packets, and none of the
-                    ' handling below runs.
+                    ' For an extra-adapter handler the loop only reads packets and restarts the
+                    ' CAN loss timer of the receiving port.
                     If GetReceivePacketStillRcving AndAlso Me._GARVIDEXIdx >= 0 AndAlso Me._GARVIDEXOffsetOfDUTIdx >= 0 Then
                         ComSnd.Msg.GARVIDEX.Idx = Me._GARVIDEXIdx
                         ComSnd.Msg.GARVIDEX.OffsetOfDUTIdx = Me._GARVIDEXOffsetOfDUTIdx
@@ -467,7 +467,7 @@ Partial Public Class ClassGARVIDEX
                                     ' example, "30 08 14" stores 8 packets and 0x14 = 20.
                                     If Configuration.GARVIDEX(Me._GARVIDEXIdx, Me._GARVIDEXOffsetOfDUTIdx).CAN(ComSnd.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId >= 0 AndAlso
                                             Configuration.GARVIDEX(Me._GARVIDEXIdx, Me._GARVIDEXOffsetOfDUTIdx).CAN(ComSnd.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = ComSnd.Msg.Rcv.Actual.Id AndAlso
-                                                ComSnd.Msg.Rcv.Data.Actual.Length > 2 AndAlso Val("&H" & ComSnd.Msg.Rcv.Data.Actual.Substring(0, 2)) = &H30 Then
+                                                ComSnd.Msg.Rcv.Data.Actual.Length >= 8 AndAlso Val("&H" & ComSnd.Msg.Rcv.Data.Actual.Substring(0, 2)) = &H30 Then
                                         ' UInteger.MaxValue disarms the match, so later frames on
                                         ' that ID go through normal processing.
                                         Configuration.GARVIDEX(Me._GARVIDEXIdx, Me._GARVIDEXOffsetOfDUTIdx).CAN(ComSnd.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = UInteger.MaxValue
@@ -564,6 +564,11 @@ Partial Public Class ClassGARVIDEX
                                 End If
                         End Select
 
+                    ElseIf GetReceivePacketStillRcving AndAlso Me._GARVIDEXExtraIdx >= 0 AndAlso Me._GARVIDEXOffsetOfDUTIdx = -1 AndAlso
+                            ComSnd.Msg.GARVIDEX.Channel.Type = ChannelTypes.CAN AndAlso ComSnd.Msg.GARVIDEX.Port.Idx < Configuration.GARVIDEXExtra(Me._GARVIDEXExtraIdx).CAN.Length Then
+                        'Reset COMLoss detection
+                        Configuration.GARVIDEXExtra(Me._GARVIDEXExtraIdx).CAN(ComSnd.Msg.GARVIDEX.Port.Idx).COMLoss = False
+                        Configuration.GARVIDEXExtra(Me._GARVIDEXExtraIdx).CAN(ComSnd.Msg.GARVIDEX.Port.Idx).COMLossTimer = Stopwatch.StartNew
                     End If
 
                 Loop Until myStopWatch.Elapsed.TotalSeconds > DBConfiguration.ReaderSubTime OrElse GetReceivePacketStillRcving = False
