@@ -128,14 +128,7 @@ Partial Public Class ClassGARVIDEX
 
                     ElseIf COMRES.Msg.Rcv.Actual.Id = DBConfiguration.CANDTCbyStatusMaskRcvId AndAlso COMRES.Msg.Rcv.Data.Actual.Length >= 2 AndAlso
                             DBConfiguration.CANDTCbyStatusMaskTermination.Length >= 2 AndAlso COMRES.Msg.Rcv.Data.Actual.Substring(0, 2) >= DBConfiguration.CANDTCbyStatusMaskTermination.Substring(0, 2) Then
-                        ' DBConfiguration is Shared, so from the first matching packet on, these
-                        ' fixed values replace the configured id and termination for every
-                        ' handler.
-                        DBConfiguration.CANDTCbyStatusMaskRcvId = 1349
-                        DBConfiguration.CANDTCbyStatusMaskTermination = "81 00 00 00 13"
-
-
-                        ' The full-prefix test uses the termination just assigned, not the one the
+                        ' The full-prefix test uses the same configured termination that the
                         ' branch condition compared.
                         If COMRES.Msg.Rcv.Data.Actual.Length >= DBConfiguration.CANDTCbyStatusMaskTermination.Length AndAlso
                             COMRES.Msg.Rcv.Data.Actual.Substring(0, DBConfiguration.CANDTCbyStatusMaskTermination.Length) = DBConfiguration.CANDTCbyStatusMaskTermination Then
@@ -254,7 +247,7 @@ Partial Public Class ClassGARVIDEX
                                 RcvHoldMsgExpectedId = UInt32.MaxValue
                                 PacketValidFlg = False
 
-                            ElseIf RcvHoldData.Length > 10 AndAlso Val("&H" + RcvHoldData.Substring(1, 1)) = 0 AndAlso Val("&H" + RcvHoldData.Substring(3, 2) + RcvHoldData.Substring(6, 2)) * 3 <= RcvHoldData.Length - 9 Then
+                            ElseIf RcvHoldData.Length > 10 AndAlso Val("&H" + RcvHoldData.Substring(1, 1)) = 0 AndAlso Val("&H" + RcvHoldData.Substring(3, 2) + RcvHoldData.Substring(6, 2)) > 0 AndAlso Val("&H" + RcvHoldData.Substring(3, 2) + RcvHoldData.Substring(6, 2)) * 3 <= RcvHoldData.Length - 9 Then
 
                                 ' Tried only when the test above fails. After a zero low digit,
                                 ' bytes two and three are read as a 16-bit length. For example,
@@ -280,7 +273,7 @@ Partial Public Class ClassGARVIDEX
                                 ' Reads the four bytes after a zero 12-bit field as the length.
                                 ' This form is tested only after the two forms above, which take
                                 ' precedence.
-                                COMRES.Msg.Rcv.Data.Actual = RcvHoldData.Substring(0, Val("&H" + RcvHoldData.Substring(6, 2) + RcvHoldData.Substring(9, 2) + RcvHoldData.Substring(12, 2) + RcvHoldData.Substring(15, 2)) * 3 + 9)
+                                COMRES.Msg.Rcv.Data.Actual = RcvHoldData.Substring(0, Val("&H" + RcvHoldData.Substring(6, 2) + RcvHoldData.Substring(9, 2) + RcvHoldData.Substring(12, 2) + RcvHoldData.Substring(15, 2)) * 3 + 18)
                                 RcvHoldData = ""
 
                                 RcvHoldMsg = COMRES
