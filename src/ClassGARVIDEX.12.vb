@@ -164,7 +164,7 @@ Partial Public Class ClassGARVIDEX
 
         Private Function Int16ToHex(ByVal i16 As Int16) As String
             ' Writes the high byte first. For example, &H1234 gives "12 34".
-            Dim strTemp As String = ByteToHex(i16 \ 256) & " " & ByteToHex(i16 Mod 256)
+            Dim strTemp As String = ByteToHex((i16 And &HFFFF) \ 256) & " " & ByteToHex((i16 And &HFFFF) Mod 256)
             Return (strTemp)
         End Function
 
@@ -180,10 +180,15 @@ Partial Public Class ClassGARVIDEX
                             Dim Idx As Integer = 0
                             Dim rc As Integer = 0
                             Dim sw As Stopwatch = Stopwatch.StartNew
-                            ' The loop also ends when no more data is available. A frame cut short
-                            ' this way returns False, and its bytes are lost because the caller
-                            ' allocates a new buffer on each call.
-                            Do While sw.Elapsed.TotalSeconds < ReceiveTimeOut AndAlso _RThread.isActive = True AndAlso _Port.DataAvailable = True
+                            ' The loop also ends when no more data is available and no frame is in
+                            ' progress. Inside a frame it waits for further bytes until the timeout.
+                            Do While sw.Elapsed.TotalSeconds < ReceiveTimeOut AndAlso _RThread.isActive = True AndAlso (_Port.DataAvailable = True OrElse Idx > 0 OrElse count > 0)
+                                If _Port.DataAvailable = False Then
+                                    If DBConfiguration.ReadThreadTimeoutInt > 0 Then
+                                        Thread.Sleep(DBConfiguration.ReadThreadTimeoutInt)
+                                    End If
+                                    Continue Do
+                                End If
                                 Try
                                     rc = _Port.ReadByte()
                                 Catch ex As Exception
