@@ -11,8 +11,14 @@ Partial Public Class ClassGARVIDEX
 
 			Dim XmitIdx As Integer
 			Dim FlowControlPacketsToSend As Integer = -1
+			' A multi-frame send rewrites the buffer and the length, so each attempt starts
+			' from these copies.
+			Dim OrigDataBytes As Byte() = CType(COMSND.Msg.Xmit.GARVIDEXDataBytes.Clone(), Byte())
+			Dim OrigDataBytesLength = COMSND.Msg.Xmit.GARVIDEXDataBytesLength
 			Do
 				Try
+					Array.Copy(OrigDataBytes, COMSND.Msg.Xmit.GARVIDEXDataBytes, OrigDataBytes.Length)
+					COMSND.Msg.Xmit.GARVIDEXDataBytesLength = OrigDataBytesLength
 					XmitIdx = 0
 					' XmitIdx is where CAN data starts in the packet: 4 header bytes, 2 more for
 					' an id above 11 bits, and 1 more for GARVIDEX423.
@@ -70,7 +76,11 @@ Partial Public Class ClassGARVIDEX
 						' and they start at AltCANIdOffset 12.
 						COMSND.Msg.Xmit.GARVIDEXDataBytesLength -= (XmitIdx + 8)
 						' The wait below ends only once this reads UInteger.MaxValue.
-						Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+						If _GARVIDEXIdx > -1 Then
+							Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+						Else
+							Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+						End If
 						COMSND.Msg.Xmit.Sent = ""
 						For iIdx As Integer = 0 To 7
 							If (XmitIdx + iIdx) >= COMSND.Msg.Xmit.GARVIDEXDataBytes.Length Then
@@ -83,22 +93,26 @@ Partial Public Class ClassGARVIDEX
 						_Port.Write(COMSND.Msg.Xmit.GARVIDEXDataBytes, 0, CShort(CShort(COMSND.Msg.Xmit.GARVIDEXDataBytes(0) + 1)))
 						While True
 							' Poll every 1 ms until RcvExpectedFlowId reads UInteger.MaxValue
-							' again or the timeout in seconds passes. On timeout the condition
-							' below is false and the remaining frames are not sent.
+							' again or the timeout in seconds passes. On timeout the rest is not
+							' sent and the failure is logged.
 							With Stopwatch.StartNew()
 								Do
 									Thread.Sleep(1)
-									If Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = UInteger.MaxValue Then Exit Do
+									If If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId) = UInteger.MaxValue Then Exit Do
 								Loop Until .Elapsed.TotalSeconds > DBConfiguration.RcvExpectedIdFlowControlTimeout
-								If Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = UInteger.MaxValue Then
-									FlowControlPacketsToSend = Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend
+								If If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId) = UInteger.MaxValue Then
+									FlowControlPacketsToSend = If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend)
 									If FlowControlPacketsToSend > 0 Then
 										' If this block cannot carry all remaining bytes, re-arm
 										' the expected id so that another flow control is awaited.
 										' For example, a block of 2 carries 14 bytes, which is
 										' fewer than 20 remaining.
 										If (FlowControlPacketsToSend * 7) < COMSND.Msg.Xmit.GARVIDEXDataBytesLength Then
-											Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+											If _GARVIDEXIdx > -1 Then
+												Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+											Else
+												Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+											End If
 										End If
 									End If
 									Do
@@ -131,7 +145,7 @@ Partial Public Class ClassGARVIDEX
 													End If
 												Else
 													COMSND.Msg.Xmit.GARVIDEXDataBytes(XmitIdx + bIdx + 1) = 0
-													If Configuration.GARVIDEX(COMSND.Msg.GARVIDEX.Idx, COMSND.Msg.GARVIDEX.OffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).PaddingEnFlg Then
+													If If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(COMSND.Msg.GARVIDEX.Idx, COMSND.Msg.GARVIDEX.OffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).PaddingEnFlg, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).PaddingEnFlg) Then
 														If bIdx < 6 Then
 															COMSND.Msg.Xmit.Sent += Hex(COMSND.Msg.Xmit.GARVIDEXDataBytes(XmitIdx + bIdx + 1)).PadLeft(2, "0") & " "
 														Else
@@ -140,10 +154,10 @@ Partial Public Class ClassGARVIDEX
 													End If
 												End If
 											Next
-											' The length byte is reduced by the number of unused
+											' Without padding, the length byte is reduced by the number of unused
 											' slots, so the write below sends fewer bytes. For
 											' example, 3 bytes left lowers byte 0 by 4.
-											If Configuration.GARVIDEX(COMSND.Msg.GARVIDEX.Idx, COMSND.Msg.GARVIDEX.OffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).PaddingEnFlg Then
+											If Not If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(COMSND.Msg.GARVIDEX.Idx, COMSND.Msg.GARVIDEX.OffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).PaddingEnFlg, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).PaddingEnFlg) Then
 												COMSND.Msg.Xmit.GARVIDEXDataBytes(0) = CByte(COMSND.Msg.Xmit.GARVIDEXDataBytes(0) - (7 - COMSND.Msg.Xmit.GARVIDEXDataBytesLength))
 											End If
 											COMSND.Msg.Xmit.GARVIDEXDataBytesLength = 0
@@ -159,18 +173,24 @@ Partial Public Class ClassGARVIDEX
 										' When the block is used up and data remains, go back to
 										' waiting for the next flow control, which was re-armed
 										' above.
-										If Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend > 0 AndAlso FlowControlPacketsToSend = 0 AndAlso COMSND.Msg.Xmit.GARVIDEXDataBytesLength > 0 Then Continue While
+										If If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend) > 0 AndAlso FlowControlPacketsToSend = 0 AndAlso COMSND.Msg.Xmit.GARVIDEXDataBytesLength > 0 Then Continue While
 										' A value of 0 or more is a fixed gap in seconds. A value
 										' of -1 uses the receiver's separation time in
 										' milliseconds. Any other negative value means no delay.
 										If DBConfiguration.RcvExpectedIdFlowControlTimeBetweenPackets >= 0.0 Then
 											Thread.Sleep(CInt(DBConfiguration.RcvExpectedIdFlowControlTimeBetweenPackets * 1000))
 										ElseIf DBConfiguration.RcvExpectedIdFlowControlTimeBetweenPackets = -1.0 Then
-											If Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime > 0 Then
-												Thread.Sleep(Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime)
+											If If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime) > 0 Then
+												Thread.Sleep(If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime))
 											End If
 										End If
 									Loop Until COMSND.Msg.Xmit.GARVIDEXDataBytesLength <= 0
+								Else
+									' No flow control: the rest is not sent. Reported; the connection is kept.
+									Err.Code = -3005
+									Err.Message = "GARVIDEX.Idx: " & _GARVIDEXIdx.ToString & " GARVIDEXOffsetOfDUTIdx: " & _GARVIDEXOffsetOfDUTIdx.ToString & " Description: No flow control received for expected id 0x" & Hex(COMSND.Msg.Rcv.Expected.Id)
+									TestForm.TestInfo.LogApplicationError.AddErrorEntry(Err.SubRoutine, Err.Code, Err.MessageFormat, Err.Message)
+									Return Err
 								End If
 								Exit While
 							End With
@@ -222,8 +242,10 @@ Partial Public Class ClassGARVIDEX
 					Return Err
 				End If
 			Loop
-			Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).ErrorMsg = "Error: " & Err.SubRoutine & " : " & Err.Message
-			Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).ErrorFlg = True
+			If _GARVIDEXIdx >= 0 AndAlso _GARVIDEXOffsetOfDUTIdx >= 0 Then
+				Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).ErrorMsg = "Error: " & Err.SubRoutine & " : " & Err.Message
+				Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).ErrorFlg = True
+			End If
 			TestForm.TestInfo.LogApplicationError.AddErrorEntry(Err.SubRoutine, Err.Code, Err.MessageFormat, Err.Message)
 			If _GARVIDEXIdx >= 0 AndAlso _GARVIDEXOffsetOfDUTIdx >= 0 Then
 				Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).DisconnectFlg = True
