@@ -17,9 +17,13 @@ Partial Public Class ClassGARVIDEX
             ErrorMessage.RetryCount = 0
 
             Dim RelayBitCount As Integer
+            Dim OrigDataBytes As Byte() = CType(COMSND.Msg.Xmit.GARVIDEXDataBytes.Clone(), Byte())
+            Dim OrigDataBytesLength = COMSND.Msg.Xmit.GARVIDEXDataBytesLength
 
             While True
                 Try
+                    Array.Copy(OrigDataBytes, COMSND.Msg.Xmit.GARVIDEXDataBytes, OrigDataBytes.Length)
+                    COMSND.Msg.Xmit.GARVIDEXDataBytesLength = OrigDataBytesLength
                     RelayBitCount = 4
                     ' 2047 (0x7FF) is the largest 11-bit CAN identifier. Any larger id is a 29-bit
                     ' extended id and needs two more header bytes, so the header is 6 bytes for
@@ -77,7 +81,11 @@ Partial Public Class ClassGARVIDEX
                         Dim iPacketCount As Integer = -1
 
                         '---- Set Rcv.Expected.Id to catch the ResponseFromECU -------
-                        Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+                        If _GARVIDEXIdx > -1 Then
+                            Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+                        Else
+                            Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+                        End If
 
                         COMSND.Msg.Xmit.Sent = ""
                         For i As Integer = 0 To COMSND.Msg.TX_DL - 1
@@ -100,23 +108,26 @@ MultiPacket:
                             ' The flow id going back to UInt32.MaxValue is taken as the sign that
                             ' the flow control frame arrived. The field is polled every 1 ms for
                             ' up to RcvExpectedIdFlowControlTimeout seconds.
-                            If Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = UInt32.MaxValue Then
+                            If If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId) = UInt32.MaxValue Then
                                 Exit Do
                             End If
 
                         Loop Until tw.Elapsed.TotalSeconds > DBConfiguration.RcvExpectedIdFlowControlTimeout
 
-                        ' If the wait timed out, this block is skipped and the result below is
-                        ' still NoError_.
-                        If Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = UInt32.MaxValue Then
-                            iPacketCount = Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend
+                        ' If the wait timed out, the rest is not sent and the failure is logged.
+                        If If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId) = UInt32.MaxValue Then
+                            iPacketCount = If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend)
                             If iPacketCount > 0 Then
                                 ' Re-arm the flow id only when this block cannot carry the rest.
                                 ' Example: a block size of 2 with TX_DL 8 carries 2 * 7 = 14
                                 ' bytes, so with 20 bytes left the field is set again to catch the
                                 ' next flow control.
                                 If iPacketCount * (COMSND.Msg.TX_DL - 1) < COMSND.Msg.Xmit.GARVIDEXDataBytesLength Then
-                                    Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id '---- Set Rcv.Expected.FlowId to catch the Flow from ECU -------
+                                    If _GARVIDEXIdx > -1 Then
+                                        Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id '---- Set Rcv.Expected.FlowId to catch the Flow from ECU -------
+                                    Else
+                                        Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowId = COMSND.Msg.Rcv.Expected.Id
+                                    End If
                                 End If
                             End If
 
@@ -182,7 +193,7 @@ MultiPacket:
                                     iPacketCount -= 1
                                 End If
 
-                                If Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend > 0 Then
+                                If If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketsToSend) > 0 Then
                                     ' When the block granted by the flow control is used up and
                                     ' data remains, go back and wait for the next flow control
                                     ' before sending more. A block size of 0 never jumps, because
@@ -200,11 +211,16 @@ MultiPacket:
                                 If DBConfiguration.RcvExpectedIdFlowControlTimeBetweenPackets >= 0 Then
                                     Thread.Sleep(CInt(DBConfiguration.RcvExpectedIdFlowControlTimeBetweenPackets * 1000))
                                 Else
-                                    If DBConfiguration.RcvExpectedIdFlowControlTimeBetweenPackets = -1 AndAlso Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime > 0 Then
-                                        Thread.Sleep(Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime)
+                                    If DBConfiguration.RcvExpectedIdFlowControlTimeBetweenPackets = -1 AndAlso If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime) > 0 Then
+                                        Thread.Sleep(If(_GARVIDEXIdx > -1, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).CAN(COMSND.Msg.GARVIDEX.Port.Idx).RcvExpectedFlowPacketSeparationTime))
                                     End If
                                 End If
                             Loop While COMSND.Msg.Xmit.GARVIDEXDataBytesLength > 0
+                        Else
+                            ErrorMessage.Code = ErrorCodes.ErrorWriteSocket
+                            ErrorMessage.Message = "GARVIDEX.Idx: " & _GARVIDEXIdx.ToString & " GARVIDEXOffsetOfDUTIdx: " & _GARVIDEXOffsetOfDUTIdx.ToString & " Description: No flow control received for expected id 0x" & Hex(COMSND.Msg.Rcv.Expected.Id)
+                            TestForm.TestInfo.LogApplicationError.AddErrorEntry(ErrorMessage.SubRoutine, ErrorMessage.Code, ErrorMessage.MessageFormat, ErrorMessage.Message)
+                            Return ErrorMessage
                         End If
                     End If
                     ErrorMessage.Code = ErrorCodes.NoError_
@@ -467,7 +483,7 @@ MultiPacket:
                     ErrorMessage.Code = ErrorCodes.NoError_
                     ErrorMessage.Message = String.Empty
                 Catch ex As Exception
-                    ErrorMessage.Code = ErrorCodes.ErrorClearCounters
+                    ErrorMessage.Code = ErrorCodes.ErrorSetGARVIDEXRelay
                     ErrorMessage.Message = "GARVIDEX.Idx: " & garvidexParameters.Idx.ToString & " GARVIDEX.OffsetOfDUTIdx: " & garvidexParameters.OffsetOfDUTIdx.ToString & " Description: " & ExceptionToString(ex)
                 End Try
                 If ErrorMessage.Code <> ErrorCodes.NoError_ Then
