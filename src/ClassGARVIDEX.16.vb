@@ -363,14 +363,23 @@ Partial Public Class ClassGARVIDEX
                     ' A single-wire port gets a transceiver mode, then the single-wire physical
                     ' layer, then the 2-wire transceiver disabled. Any other port type gets the
                     ' 2-wire physical layer and then the 2-wire transceiver enabled.
-                    If Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortType = CANPortTypes.SW Then
-                        If Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType = CANPortSWTransceiverTypes.Sleep Then
+                    Dim SelectedPortType As CANPortTypes
+                    Dim SelectedSWTransceiverType As CANPortSWTransceiverTypes
+                    If GARVIDEX.Idx >= 0 AndAlso GARVIDEX.OffsetOfDUTIdx >= 0 Then
+                        SelectedPortType = Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortType
+                        SelectedSWTransceiverType = Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType
+                    ElseIf Configuration.GARVIDEXExtraCnt > 0 AndAlso GARVIDEX.Idx >= 0 AndAlso GARVIDEX.OffsetOfDUTIdx = -1 Then
+                        SelectedPortType = Configuration.GARVIDEXExtra(GARVIDEX.Idx).CAN(GARVIDEX.Port.Idx).PortType
+                        SelectedSWTransceiverType = Configuration.GARVIDEXExtra(GARVIDEX.Idx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType
+                    End If
+                    If SelectedPortType = CANPortTypes.SW Then
+                        If SelectedSWTransceiverType = CANPortSWTransceiverTypes.Sleep Then
                             CommandDescription = "Set SWC transceiver mode: Sleep"
                             AVTCMD = Configuration.CAN_CMD.SWCSleep
-                        ElseIf Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType = CANPortSWTransceiverTypes.Highspeed Then
+                        ElseIf SelectedSWTransceiverType = CANPortSWTransceiverTypes.Highspeed Then
                             CommandDescription = "Set SWC transceiver mode: HighSpeed"
                             AVTCMD = Configuration.CAN_CMD.SWCHighSpeed
-                        ElseIf Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType = CANPortSWTransceiverTypes.Wakeup Then
+                        ElseIf SelectedSWTransceiverType = CANPortSWTransceiverTypes.Wakeup Then
                             CommandDescription = "Set SWC transceiver mode: Wakeup"
                             AVTCMD = Configuration.CAN_CMD.SWCWakeup
                         Else
