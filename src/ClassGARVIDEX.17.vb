@@ -168,18 +168,18 @@ Partial Public Class ClassGARVIDEX
                     End If
                 End If
 
-                ' Unlike the other steps, this block reads only Configuration.GARVIDEX. It needs
-                ' OffsetOfDUTIdx to be 0 or more, and anything else lands in the catch with -3600.
+                ' This block reads Configuration.GARVIDEX when OffsetOfDUTIdx is 0 or more, and
+                ' Configuration.GARVIDEXExtra otherwise. A failed read lands in the catch with -3600.
                 If GARVIDEX.Port.Idx = 1 Then
                     ' Any transceiver type other than Sleep, Highspeed or Wakeup falls through to
                     ' Normal.
-                    If Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType = CANPortSWTransceiverTypes.Sleep Then
+                    If If(GARVIDEX.OffsetOfDUTIdx >= 0, Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType, Configuration.GARVIDEXExtra(GARVIDEX.Idx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType) = CANPortSWTransceiverTypes.Sleep Then
                         Description = "Set SWC transceiver mode: Sleep"
                         AVTCMD = Configuration.CAN_CMD.SWCSleep
-                    ElseIf Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType = CANPortSWTransceiverTypes.Highspeed Then
+                    ElseIf If(GARVIDEX.OffsetOfDUTIdx >= 0, Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType, Configuration.GARVIDEXExtra(GARVIDEX.Idx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType) = CANPortSWTransceiverTypes.Highspeed Then
                         Description = "Set SWC transceiver mode: HighSpeed"
                         AVTCMD = Configuration.CAN_CMD.SWCHighSpeed
-                    ElseIf Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType = CANPortSWTransceiverTypes.Wakeup Then
+                    ElseIf If(GARVIDEX.OffsetOfDUTIdx >= 0, Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType, Configuration.GARVIDEXExtra(GARVIDEX.Idx).CAN(GARVIDEX.Port.Idx).PortSWTransceiverType) = CANPortSWTransceiverTypes.Wakeup Then
                         Description = "Set SWC transceiver mode: Wakeup"
                         AVTCMD = Configuration.CAN_CMD.SWCWakeup
                     Else
@@ -202,7 +202,7 @@ Partial Public Class ClassGARVIDEX
 
                     ' A SW port type selects single-wire CAN. Every other port type gets 2-wire,
                     ' so a physical layer command is queued for port 1 either way.
-                    If Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortType = CANPortTypes.SW Then
+                    If If(GARVIDEX.OffsetOfDUTIdx >= 0, Configuration.GARVIDEX(GARVIDEX.Idx, GARVIDEX.OffsetOfDUTIdx).CAN(GARVIDEX.Port.Idx).PortType, Configuration.GARVIDEXExtra(GARVIDEX.Idx).CAN(GARVIDEX.Port.Idx).PortType) = CANPortTypes.SW Then
                         Description = "Set CAN1 physical layer to single wire CAN"
                         AVTCMD = Configuration.CAN_CMD.CAN1PhysicalLayerSWC
                         If DBConfiguration.GetAVTCMDUseforCurrentModel(GARVIDEX, AVTCMD, "", 0, CMDBytes, CMDBytesLen) Then
