@@ -372,7 +372,7 @@ Partial Public Class ClassGARVIDEX
 
                     For i = 0 To LINMsgSignalsArray1DimLen - 1
 
-                        If LINMsgSignalsArray(DUTIdx, i).Msg.Signals.SignalsArrayIdx > FindLastLINMsgSignalsArrayIdx Then
+                        If LINMsgSignalsArray(DUTIdx, i).Msg.Signals.SignalsArrayIdx >= 0 Then
                             FindLastLINMsgSignalsArrayIdx = i
                         End If
                     Next
