@@ -85,7 +85,7 @@ Partial Public Class ClassGARVIDEX
                                         EncodeDecodeParameters, _
                                         LINMsgCommandsArray(DUTIdx, MsgCommandsArrayIdx).Msg.Xmit.DataBytes, _
                                         LINMsgCommandsArray(DUTIdx, MsgCommandsArrayIdx).Msg.Xmit.DataEncoded, _
-                                        LINMsgCommandsArray(DUTIdx, MsgCommandsArrayIdx).Msg.Xmit.DataBytesLength, _
+                                        LINMsgCommandsArray(DUTIdx, MsgCommandsArrayIdx).Msg.Xmit.DataEncodedLength, _
                                         Formula)
                                     ' A failed signal is logged with its DUT and row, and the loop
                                     ' goes on. The remaining signals of the message are still
