@@ -172,7 +172,7 @@ Partial Public Class ClassGARVIDEX
                                     If GARVIDEXPortName.Trim.ToUpper = Extra_CANMsgSignalsArray(J, i).Msg.GARVIDEX.Port.Name.Trim.ToUpper AndAlso _
                                                 Id = Extra_CANMsgSignalsArray(J, i).Msg.Xmit.Id AndAlso _
                                                 Id29Bit = Extra_CANMsgSignalsArray(J, i).Msg.Xmit.Id29bit AndAlso _
-                                                (UseMsgName.Length = 0 OrElse UseMsgName.Trim.ToUpper = Extra_CANMsgSignalsArray(DUTIdx, i).Msg.MessageName.ToUpper) Then
+                                                (UseMsgName.Length = 0 OrElse UseMsgName.Trim.ToUpper = Extra_CANMsgSignalsArray(J, i).Msg.MessageName.ToUpper) Then
                                         _Idx = i
                                         ' Exit For here leaves only the entry loop. The check
                                         ' after the loop ends the DUT loop once a match is found.
