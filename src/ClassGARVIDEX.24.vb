@@ -86,7 +86,7 @@ Partial Public Class ClassGARVIDEX
                 FindLastLINMsgsCommandsArrayIdx = -1
                 If Not IsNothing(LINMsgCommandsArray) Then
                     For ArrayIdx As Integer = 0 To LINMsgCommandsArray1DimLen - 1
-                        If LINMsgCommandsArray(DUTIdx, ArrayIdx).Msg.Commands.CommandsArrayIdx > FindLastLINMsgsCommandsArrayIdx Then
+                        If LINMsgCommandsArray(DUTIdx, ArrayIdx).Msg.Commands.CommandsArrayIdx >= 0 Then
                             FindLastLINMsgsCommandsArrayIdx = ArrayIdx
                         End If
                     Next
@@ -127,7 +127,7 @@ Partial Public Class ClassGARVIDEX
                                 Dim RcvFixedDataStr As String = LINCommandsArray(DUTIdx, LINCommandsArrayIdx).Commands.Rcv.FixedData.ToUpper  ' Rcv fixed data string may have X to signify bytes that can be anything and so the original message data must be used to comppare these bytes
                                 Dim StartIdx As Integer = 0
                                 Dim XIdx As Integer = RcvFixedDataStr.IndexOf("X"c, StartIdx)
-                                If XIdx <> -1 Then
+                                If XIdx <> -1 AndAlso RcvFixedDataStr.Length >= 5 Then
                                     RcvFixedDataStr = LINMsgCommandsArray(DUTIdx, LINMsgCommandsArrayIdx).Msg.Rcv.Data.Actual.Substring(0, 5) + RcvFixedDataStr.Substring(5, RcvFixedDataStr.Length - 5)
                                 End If
                                 Do
