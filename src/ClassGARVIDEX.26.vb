@@ -57,7 +57,9 @@ Partial Public Class ClassGARVIDEX
                         sendBytes(0) = Convert.ToByte(&H75)
                     End If
                     sendBytes(1) = Convert.ToByte(&H1B)
-                    sendBytes(2) = Convert.ToByte(GARVIDEX.Channel.No)
+                    Dim linGARVIDEX As GARVIDEXParametersStruct = GARVIDEX
+                    linGARVIDEX.SetChannelNoByPortIdxAndChannelType(ChannelTypes.LIN)
+                    sendBytes(2) = Convert.ToByte(linGARVIDEX.Channel.No)
                     sendBytes(3) = Convert.ToByte(GARVIDEX.Msg.No)
                     If GARVIDEX.ModelType = GARVIDEXModelTypes.GARVIDEX843 Or
                             GARVIDEX.ModelType = GARVIDEXModelTypes.GARVIDEX853 Then
