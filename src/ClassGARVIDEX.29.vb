@@ -239,9 +239,9 @@ Partial Public Class ClassGARVIDEX
                                 ElseIf sentLength > 8 Then
                                     ' Above 8 bytes, padding fills to 8 plus a multiple of 7: 10
                                     ' bytes get 5 more for 15, and 16 bytes get 6 more for 22. A
-                                    ' length already at 8 plus a multiple of 7, such as 15, still
-                                    ' gets 7 more. Exactly 8 gets none.
-                                    PaddingBytes = 7 - ((sentLength - 8) - ((sentLength - 8) \ 7 * 7))
+                                    ' length already at 8 plus a multiple of 7, such as 15, gets
+                                    ' none, as does exactly 8.
+                                    PaddingBytes = (7 - ((sentLength - 8) - (((sentLength - 8) \ 7) * 7))) Mod 7
                                 End If
 
                                 If PaddingBytes > 0 Then
