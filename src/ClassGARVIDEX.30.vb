@@ -73,7 +73,7 @@ Partial Public Class ClassGARVIDEX
                             ' TX_DL - 1 bytes. With TX_DL 8 and 20 bytes, 12 are over, 12 mod 7 =
                             ' 5, so 2 pad bytes give 22 = 8 + 2 * 7. A TX_DL of 1 makes the
                             ' divisor zero and throws DivideByZeroException.
-                            PadCount = Msg.TX_DL - 1 - (ByteCount - Msg.TX_DL - (ByteCount - Msg.TX_DL) \ (Msg.TX_DL - 1) * (Msg.TX_DL - 1))
+                            PadCount = (Msg.TX_DL - 1 - (ByteCount - Msg.TX_DL) Mod (Msg.TX_DL - 1)) Mod (Msg.TX_DL - 1)
                         End If
                         If PadCount > 0 Then
                             sb.Clear()
