@@ -63,6 +63,7 @@ Partial Class ClassGARVIDEX
             ' Out-of-range indexes are ignored and leave NextSendIdx unchanged.
             If (LINCommandNextSendIdx >= 0) AndAlso (LINCommandNextSendIdx < DBConfiguration.LINMsgCommandsArray1DimLen) Then
                 _LIN.Command.NextSendIdx = LINCommandNextSendIdx
+                SetLINCommandNextSendIdx = True
             End If
         End Function
         ''' <summary>
@@ -192,6 +193,7 @@ Partial Class ClassGARVIDEX
                     If _GARVIDEXIdx < Configuration.GARVIDEXCnt AndAlso Not IsNothing(_Client) AndAlso Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).nwIsCreated Then
                         If Not _Client.Connected Then
                             'reconnect the socket
+                            _Client.Close()
                             _Client = New TcpClient() ' Setup client for new connection.
                             _Client.Connect(Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).IPAddress, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).IPPort) ' Connect to the remote GARVIDEX.
                             _Port = _Client.GetStream()
@@ -202,6 +204,8 @@ Partial Class ClassGARVIDEX
                             _Client.Connect(Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).IPAddress, Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).IPPort) ' Connect to the remote GARVIDEX.
                             _Port = _Client.GetStream()
                         End If
+                        _Port.ReadTimeout = DBConfiguration.NetworkReadTime * 1000
+                        _Port.WriteTimeout = DBConfiguration.NetworkWriteTime * 1000
                         Configuration.NetworkStateChangedFlg = True
                     End If
                 ElseIf Configuration.GARVIDEXExtraCnt > 0 AndAlso _GARVIDEXExtraIdx >= 0 AndAlso _GARVIDEXOffsetOfDUTIdx = -1 Then
@@ -230,6 +234,7 @@ Partial Class ClassGARVIDEX
                     If Not IsNothing(_Client) AndAlso Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).nwIsCreated Then
                         If Not _Client.Connected Then
                             'reconnect the socket
+                            _Client.Close()
                             _Client = New TcpClient() ' Setup client for new connection.
                             _Client.Connect(Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).IPAddress, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).IPPort) ' Connect to the remote GARVIDEX.
                             _Port = _Client.GetStream()
@@ -240,6 +245,8 @@ Partial Class ClassGARVIDEX
                             _Client.Connect(Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).IPAddress, Configuration.GARVIDEXExtra(_GARVIDEXExtraIdx).IPPort) ' Connect to the remote GARVIDEX.
                             _Port = _Client.GetStream()
                         End If
+                        _Port.ReadTimeout = DBConfiguration.NetworkReadTime * 1000
+                        _Port.WriteTimeout = DBConfiguration.NetworkWriteTime * 1000
                         Configuration.NetworkStateChangedFlg = True
                     End If
                 End If
