@@ -112,9 +112,9 @@ Partial Public Class ClassGARVIDEX
         ElseIf Configuration.GARVIDEXExtraCnt > 0 AndAlso GARVIDEXIdx >= 0 AndAlso GARVIDEXOffsetOfDUTIdx = -1 Then
             If Configuration.UseIpAddressAfterDUTsForGARVIDEXExtraFlg Then
                 Dim IpAddresses As String() = Configuration.IpAddresses.Split(","c)
-                ' An extra device takes the first entry after all DUT devices: with GARVIDEXCnt 4 and 2
-                ' per DUT, entry 8. GARVIDEXIdx is not used here.
-                Dim FullIdx As Integer = Configuration.GARVIDEXCnt * Configuration.NoOfAVTsPerDut
+                ' Extra devices take the entries after all DUT devices: with GARVIDEXCnt 4 and 2
+                ' per DUT, extra device 0 reads entry 8 and extra device 1 reads entry 9.
+                Dim FullIdx As Integer = Configuration.GARVIDEXCnt * Configuration.NoOfAVTsPerDut + GARVIDEXIdx
                 If FullIdx < IpAddresses.Length Then
                     GetGARVIDEXIpAddress = IpAddresses(FullIdx)
                 End If
