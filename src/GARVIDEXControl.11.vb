@@ -306,7 +306,7 @@ Partial Public Class GARVIDEXControl
             ' The last four bytes hold the initial value: 00 00 00 FF = 255, as in the Notes line.
             ln = "78 40 01 01 00 00 00 00 FF" : outFile.WriteLine(ln)
             ln = ";Increment:" : outFile.WriteLine(ln)
-            ln = "78 40 02 01 00 FF FF FF FE" : outFile.WriteLine(ln)
+            ln = "78 40 02 01 00 FF FF FF FF" : outFile.WriteLine(ln)
             ln = ";Maximum:" : outFile.WriteLine(ln)
             ln = "78 40 03 01 00 00 00 00 FF" : outFile.WriteLine(ln)
             ln = ";Enable:" : outFile.WriteLine(ln)
@@ -502,7 +502,7 @@ Partial Public Class GARVIDEXControl
             (e.KeyCode = Keys.Up OrElse e.KeyCode = Keys.Down OrElse
                 e.KeyCode = Keys.Left OrElse e.KeyCode = Keys.Right OrElse
                 e.KeyCode = Keys.Home OrElse e.KeyCode = Keys.End OrElse
-                e.KeyCode = Keys.Back OrElse e.KeyCode = Keys.ShiftKey OrElse e.KeyCode = Keys.Delete) Then
+                e.KeyCode = Keys.Back OrElse e.KeyCode = Keys.ShiftKey OrElse e.KeyCode = Keys.ControlKey OrElse e.KeyCode = Keys.Delete) Then
             If Not IsNumeric(tbCommandsInBetweenTime.Text) Then
                 tbCommandsInBetweenTime.BackColor = TesterParameters.TextError
             Else
