@@ -86,11 +86,11 @@ Partial Public Class GARVIDEXControl
             End If
         Next
 
-        ' The list must hold at least one item here, since setting ComboBox.SelectedIndex to 0 on
-        ' an empty list throws ArgumentOutOfRangeException.
+        ' The index is set only when the list holds at least one item, since setting
+        ' ComboBox.SelectedIndex to 0 on an empty list throws ArgumentOutOfRangeException.
         _GARVIDEX.Port.Idx = 0
 
-        cbGARVIDEXPortName.SelectedIndex = _GARVIDEX.Port.Idx
+        If cbGARVIDEXPortName.Items.Count > 0 Then cbGARVIDEXPortName.SelectedIndex = _GARVIDEX.Port.Idx
 
         tblGARVIDEXSettings.RowStyles(0).Height = 200
         tblGARVIDEXSettings.RowStyles(1).Height = 376
