@@ -342,7 +342,7 @@ Partial Public Class GARVIDEXControl
 
     Private Sub pCOMMsg_Paint(sender As Object, e As PaintEventArgs) Handles pCOMMsg.Paint
         ' Draws a single solid border in ControlDark.
-        ControlPaint.DrawBorder(e.Graphics, e.ClipRectangle, SystemColors.ControlDark, ButtonBorderStyle.Solid)
+        ControlPaint.DrawBorder(e.Graphics, pCOMMsg.ClientRectangle, SystemColors.ControlDark, ButtonBorderStyle.Solid)
     End Sub
 
 
@@ -511,6 +511,10 @@ Partial Public Class GARVIDEXControl
 
             ' Top2
             g.DrawLine(borderPen, New Point(rect.X + x + CInt(strSize.Width) + 3, rect.Y), New Point(rect.X + rect.Width, rect.Y))
+
+            borderPen.Dispose()
+            borderBrush.Dispose()
+            textBrush.Dispose()
 
         End If
     End Sub
