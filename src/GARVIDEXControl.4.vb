@@ -190,8 +190,8 @@ Partial Public Class GARVIDEXControl
 
         Try
             If BaudRateCMD.ToUpper.Length >= "5x 03 <KLINE_BaudRate2>".Length + 5 Then
-                If BaudRateCMD.ToUpper.Substring(0, "5x 03 <KLINE_BaudRate2>".Length - 1) = "5x 03 <KLINE_BaudRate2>" Then
-                    Dim s As String = BaudRateCMD.ToUpper.Substring("5x 03 <KLINE_BaudRate2>".Length, 5).Replace(" ", "")
+                If BaudRateCMD.ToUpper.Substring(0, "5x 03 <KLINE_BaudRate2>".Length) = "5x 03 <KLINE_BaudRate2>".ToUpper Then
+                    Dim s As String = BaudRateCMD.ToUpper.Substring("5x 03 <KLINE_BaudRate2>".Length + 1, 5).Replace(" ", "")
                     rval = (25000000 / (16 * Val("&H" + s))).ToString("#0.000")
                 End If
             End If
