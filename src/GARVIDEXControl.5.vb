@@ -332,10 +332,15 @@ Partial Public Class GARVIDEXControl
         Dim TitleText As String
         GARVIDEXLocal.Initialize(_AVTidx)
 
-        ' The command is always built for the entry at (_AVTidx, 0) with model GARVIDEX853, whatever is
-        ' selected elsewhere.
+        ' The command is built with model GARVIDEX853, whatever is selected elsewhere, for the entry
+        ' at (_AVTidx, 0), or for an extra device when _AVTidx is at or past GARVIDEXCnt.
         GARVIDEXLocal.ModelType = ClassGARVIDEX.GARVIDEXModelTypes.GARVIDEX853
-        GARVIDEXLocal.OffsetOfDUTIdx = 0
+        If _AVTidx >= ClassGARVIDEX.Configuration.GARVIDEXCnt Then
+            GARVIDEXLocal.Idx = _AVTidx - ClassGARVIDEX.Configuration.GARVIDEXCnt
+            GARVIDEXLocal.OffsetOfDUTIdx = -1
+        Else
+            GARVIDEXLocal.OffsetOfDUTIdx = 0
+        End If
 
         TitleText = "BtnSendCommand"
 
@@ -371,7 +376,7 @@ Partial Public Class GARVIDEXControl
                     End If
                     ' Marking the entry Altered makes the next UpdateNetworkStatus show the
                     ' InitializeGARVIDEX warning.
-                    ClassGARVIDEX.Configuration.GARVIDEX(GARVIDEXLocal.Idx, GARVIDEXLocal.OffsetOfDUTIdx).Altered = True
+                    If GARVIDEXLocal.OffsetOfDUTIdx >= 0 Then ClassGARVIDEX.Configuration.GARVIDEX(GARVIDEXLocal.Idx, GARVIDEXLocal.OffsetOfDUTIdx).Altered = True
                     ClassGARVIDEX.Configuration.NetworkStateChangedFlg = True
                 Else
                     tbSendMessage.BackColor = TesterParameters.TextError
@@ -531,7 +536,7 @@ Partial Public Class GARVIDEXControl
             ' At 30000 rows the oldest row is removed before one is appended, so the grid never
             ' holds more than 30000 rows.
             If Me.DisplayCOMSpread.Sheets(0).RowCount > 29999 Then
-                Me.DisplayCOMSpread.Sheets(0).Rows(0, 1).Remove()
+                Me.DisplayCOMSpread.Sheets(0).Rows(0).Remove()
             End If
 
             Me.DisplayCOMSpread.ActiveSheet.RowCount = Me.DisplayCOMSpread.ActiveSheet.RowCount + 1
@@ -570,7 +575,7 @@ Partial Public Class GARVIDEXControl
             End If
         Else
             If Me.DisplayCOMSpread.Sheets(0).RowCount > 29999 Then
-                Me.DisplayCOMSpread.Sheets(0).Rows(0, 1).Remove()
+                Me.DisplayCOMSpread.Sheets(0).Rows(0).Remove()
             End If
 
             Me.DisplayCOMSpread.ActiveSheet.RowCount = Me.DisplayCOMSpread.ActiveSheet.RowCount + 1
