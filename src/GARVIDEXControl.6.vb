@@ -72,7 +72,8 @@ Partial Public Class GARVIDEXControl
     Public Sub StartUpdateComThreadHandler()
         ' The kill flag is reset before starting. Left True from a stop, it would end the new
         ' thread after its first pass.
-        If IsNothing(UpdateComThread) OrElse UpdateComThread.IsAlive = False Then
+        Dim OldThread As Threading.Thread = UpdateComThread
+        If IsNothing(OldThread) OrElse OldThread.IsAlive = False OrElse Info.UpdateCOMThreadKill = True Then
             Info.UpdateCOMThreadKill = False
             ClearDisplayAVTCMDMessageTrafficQueue()
             UpdateComThread = New Threading.Thread(AddressOf UpdateComThreadHandler)
@@ -128,11 +129,12 @@ Partial Public Class GARVIDEXControl
                     End If
                 Next
             End If
-        Loop Until Info.UpdateCOMThreadKill = True
-        ' The flag and the reference are cleared so StartUpdateComThreadHandler can start a new
-        ' thread.
-        Info.UpdateCOMThreadKill = False
-        UpdateComThread = Nothing
+        Loop Until Info.UpdateCOMThreadKill = True OrElse UpdateComThread IsNot Threading.Thread.CurrentThread
+        ' If this is still the current thread, the reference and the flag are cleared so
+        ' StartUpdateComThreadHandler can start a new thread.
+        If Threading.Interlocked.CompareExchange(UpdateComThread, Nothing, Threading.Thread.CurrentThread) Is Threading.Thread.CurrentThread Then
+            Info.UpdateCOMThreadKill = False
+        End If
     End Sub
 
 #End Region
@@ -524,7 +526,7 @@ Partial Public Class GARVIDEXControl
             ' Make sure the folder is present
             If Directory.Exists(Info.AVTDWNFileFolder) = False Then
                 Info.AVTDWNFileFolder = Application.StartupPath & "\AVTdwnFiles"
-                Directory.CreateDirectory("AVTdwnFiles")
+                Directory.CreateDirectory(Info.AVTDWNFileFolder)
             End If
         Catch ex As Exception
         End Try
@@ -576,7 +578,12 @@ Partial Public Class GARVIDEXControl
             AVTPIParam.Initialize(_AVTidx)
             ' Download commands are always queued as GARVIDEX853, whatever model this control shows.
             AVTPIParam.ModelType = ClassGARVIDEX.GARVIDEXModelTypes.GARVIDEX853
-            AVTPIParam.OffsetOfDUTIdx = 0
+            If _AVTidx >= ClassGARVIDEX.Configuration.GARVIDEXCnt Then
+                AVTPIParam.Idx = _AVTidx - ClassGARVIDEX.Configuration.GARVIDEXCnt
+                AVTPIParam.OffsetOfDUTIdx = -1
+            Else
+                AVTPIParam.OffsetOfDUTIdx = 0
+            End If
             GARVIDEX_CommandContent.ModelTypes = "GARVIDEX853"
             For i As Integer = 0 To DWNFileCommands.Count - 1
                 GARVIDEX_CommandContent.CommandString = DWNFileCommands(i).XmitData
