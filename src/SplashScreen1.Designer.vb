@@ -96,7 +96,7 @@ Partial NotInheritable Class SplashScreen1
       Me.tlpLogo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 500.0!))
       Me.tlpLogo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
       Me.tlpLogo.Controls.Add(Me.MainLayoutPanel, 0, 0)
-      Me.tlpLogo.Controls.Add(Me.DetailsLayoutPanel, 2, 0)
+      Me.tlpLogo.Controls.Add(Me.DetailsLayoutPanel, 1, 0)
       Me.tlpLogo.Dock = System.Windows.Forms.DockStyle.Fill
       Me.tlpLogo.Location = New System.Drawing.Point(3, 3)
       Me.tlpLogo.Name = "tlpLogo"
