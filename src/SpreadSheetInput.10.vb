@@ -148,9 +148,8 @@ Partial Public Class SpreadSheetInput
             ' AnchorRow. Rows outside the backing array are skipped.
             For i = tSelection.AnchorRow To tSelection.AnchorRow + (tSelection.LeadRow - tSelection.AnchorRow) Step 1
                 If (i < Info.InputArray.Edit.Array.RowCount) Then
-                    ' A selection anchored in column 0 is treated as whole rows, and every column
-                    ' is marked.
-                    If tSelection.AnchorColumn = 0 Then
+                    ' A whole-row selection marks every column.
+                    If tSelection.IsSelected(tSelection.AnchorRow, -1) Then
                         For j = 0 To EditSpread.Sheets(0).ColumnCount - 1 Step 1
                             EditSpread.Sheets(0).Cells(i, j).BackColor = TesterParameters.SpreadSheetModified
                             Info.InputArray.Edit.Array.Cells(i, j).Text.Value.Current = EditSpread.Sheets(0).Cells(i, j).Text
@@ -202,7 +201,7 @@ Partial Public Class SpreadSheetInput
     End Sub
 
     Public Sub PasteClipBoard()
-        Dim VirtualFarPoint As FarPoint.Win.Spread.FpSpread
+        Dim VirtualFarPoint As FarPoint.Win.Spread.FpSpread = Nothing
         Dim VirtualFarPointSelection As FarPoint.Win.Spread.Model.ISheetSelectionModel
         Dim SelectionRange As CellRange = Nothing
         Dim TesterResponse As String
@@ -281,11 +280,11 @@ Partial Public Class SpreadSheetInput
             ClassCursor.Instance.SetWindowsFormsCursorType(ClassCursor.SetCursorTypes.SaveCursorCurrentAndSetWaitCursor)
 
             ' Rows are counted from EditSpread's active cell. The choice between whole rows and a
-            ' column range comes from the off-screen selection's AnchorColumn. Rows at or past the
+            ' column range comes from the off-screen selection's whole-row test. Rows at or past the
             ' backing array's RowCount have no backing cell and are skipped.
             For i = EditSpread.Sheets(0).ActiveRowIndex To EditSpread.Sheets(0).ActiveRowIndex + (VirtualFarPointSelection.LeadRow - VirtualFarPointSelection.AnchorRow) Step 1
                 If (i < Info.InputArray.Edit.Array.RowCount) Then
-                    If VirtualFarPointSelection.AnchorColumn = 0 Then
+                    If VirtualFarPointSelection.IsSelected(VirtualFarPointSelection.AnchorRow, -1) Then
                         For j = 0 To EditSpread.Sheets(0).ColumnCount - 1 Step 1
                             ' The text is stored in the backing array before SetupEditSpreadCell.
                             ' The back color and column span are written after it, so they are the
@@ -314,6 +313,9 @@ Partial Public Class SpreadSheetInput
         End If
 
 Finished:
+        If VirtualFarPoint IsNot Nothing Then
+            VirtualFarPoint.Dispose()
+        End If
     End Sub
 
     ''' <summary>
@@ -784,12 +786,12 @@ AttemptEditFocus:
     Private Sub EditSpread_DragFillBlockCompleted(sender As Object, e As DragFillBlockCompletedEventArgs) Handles EditSpread.DragFillBlockCompleted
         Dim RowLimit As Integer
 
-        RowLimit = e.RowBegin + e.NumberToCopy
+        RowLimit = e.RowEnd + e.NumberToCopy
 
-        ' Here j walks rows and i walks columns. The row loop steps by the block height, so
-        ' RowBegin 2, RowEnd 3 and NumberToCopy 6 visit rows 2, 4, 6 and 8, marking every block
-        ' column on each. Rows past the backing array are skipped.
-        For j As Integer = e.RowBegin To RowLimit Step (e.RowEnd - e.RowBegin) + 1
+        ' Here j walks rows and i walks columns. RowBegin to RowEnd is the source block and the
+        ' NumberToCopy rows below it are filled, so RowBegin 2, RowEnd 3 and NumberToCopy 6 visit
+        ' rows 2 to 9, marking every block column on each. Rows past the backing array are skipped.
+        For j As Integer = e.RowBegin To RowLimit Step 1
             If (j < Info.InputArray.Edit.Array.RowCount) Then
                 For i As Integer = e.ColumnBegin To e.ColumnEnd Step 1
                     Me.EditSpread.Sheets(0).Cells(j, i).BackColor = TesterParameters.SpreadSheetModified
