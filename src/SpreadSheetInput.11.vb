@@ -767,7 +767,7 @@ Partial Public Class SpreadSheetInput
                                     DotZeroCount += 1
                                     CustomLocation = InStr(CustomLocation + 1, FormatStyle.Custom, "0")
                                 Loop While CustomLocation > 0
-                                TrySource = Format(TrySource, "e")
+                                TrySource = Format(CDec(TrySource), "e")
                                 ' InStr gives the 1-based position of the sign, so
                                 ' Substring(CustomLocation) starts at the first exponent digit.
                                 CustomLocation = InStr(TrySource, "+")
@@ -778,7 +778,7 @@ Partial Public Class SpreadSheetInput
                                     ' between 1 and just under 10.
                                     Return (Convert.ToDouble(CDec(TrySource)) / (10 ^ ExponentValue)).ToString & "e+" & New String("0"c, DotZeroCount - ExponentValue.ToString.Length) & ExponentValue.ToString
                                 Else
-                                    CustomLocation = InStr(TrySource, "-")
+                                    CustomLocation = InStrRev(TrySource, "-")
                                     If CustomLocation > 0 Then
                                         ExponentValue = Val(TrySource.Substring(CustomLocation))
                                         Return (Convert.ToDouble(CDec(TrySource)) * (10 ^ ExponentValue)).ToString & "e-" & New String("0"c, DotZeroCount - ExponentValue.ToString.Length) & ExponentValue.ToString
@@ -1130,7 +1130,7 @@ Partial Public Class SpreadSheetInput
                                         If ValueDelimitedDateTime(TimeIndex).Contains(".") Then 'seconds MilliSeconds
                                             Dim tempValues() As String = ValueDelimitedDateTime(TimeIndex).Split("."c)
                                             NewSecond = Val(tempValues(0))
-                                            NewMilliSeconds = Val(tempValues(1))
+                                            NewMilliSeconds = Val(tempValues(1).PadRight(3, "0"c).Substring(0, 3))
                                         Else 'no MilliSeconds
                                             NewSecond = Val(ValueDelimitedDateTime(TimeIndex))
                                         End If
