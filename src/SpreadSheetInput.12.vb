@@ -30,6 +30,8 @@ Partial Public Class SpreadSheetInput
                 If Custom.Contains("[" & MinMaxWarningMessageTypes.WarningOnly.ToString & "]") Then
                     Custom = Custom.Replace("[" & MinMaxWarningMessageTypes.WarningOnly.ToString & "]", "")
                     MinMaxWarningMessage = MinMaxWarningMessageTypes.WarningOnly
+                ElseIf Custom.Contains("[" & MinMaxWarningMessageTypes.WarningWithAccept.ToString & "]") Then
+                    Custom = Custom.Replace("[" & MinMaxWarningMessageTypes.WarningWithAccept.ToString & "]", "")
                 End If
             End If
             ' The length must exceed 2, so a bare "0x" or "&H" is copied unchanged. "0x1F" and
@@ -57,7 +59,7 @@ Partial Public Class SpreadSheetInput
                         ' range makes CDec throw.
                         If CDec(Min) < SByte.MinValue Then
                             Min = SByte.MinValue.ToString
-                        ElseIf Val(Min) > SByte.MaxValue Then
+                        ElseIf CDec(Min) > SByte.MaxValue Then
                             Min = SByte.MaxValue.ToString
                         End If
                     End If
@@ -66,7 +68,7 @@ Partial Public Class SpreadSheetInput
                         ' Values inside the range keep their original text.
                         If CDec(Max) < SByte.MinValue Then
                             Max = SByte.MinValue.ToString
-                        ElseIf Val(Max) > SByte.MaxValue Then
+                        ElseIf CDec(Max) > SByte.MaxValue Then
                             Max = SByte.MaxValue.ToString
                         End If
                     End If
