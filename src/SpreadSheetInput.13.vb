@@ -440,9 +440,10 @@ Partial Public Class SpreadSheetInput
                 If WarningTypeIndex = -1 Then
                     SetItem(FormatStyleTypes.Custom, FormatValueTypes.Custom, iisNumericValue, iFormatStyle, iMin, iMax)
                 Else
-                    ' With a warning tag, the rest of the custom format is dropped and replaced by
-                    ' "0.0". For example, "0.000[WarningOnly]" becomes "0.0[WarningOnly]".
-                    SetItem(FormatStyleTypes.Custom, FormatValueTypes.Custom, iisNumericValue, "0.0" & "[" & WarningTypeNames(WarningTypeIndex) & "]", iMin, iMax)
+                    ' With a warning tag, the rest of the custom format is kept and the tag is
+                    ' appended again; an empty format becomes "0.0". For example,
+                    ' "0.000[WarningOnly]" stays "0.000[WarningOnly]".
+                    SetItem(FormatStyleTypes.Custom, FormatValueTypes.Custom, iisNumericValue, If(iFormatStyle.Length = 0, "0.0", iFormatStyle) & "[" & WarningTypeNames(WarningTypeIndex) & "]", iMin, iMax)
                 End If
 
             End If
