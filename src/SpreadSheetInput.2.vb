@@ -22,6 +22,7 @@ Partial Public Class SpreadSheetInput
             Try
                 Me.Invoke(MyDelegate, New Object() {})
             Catch ex As Exception
+                Throw
             End Try
         Else
             ' The new row is always the last one, so the steps below address it as RowCount - 1.
