@@ -41,15 +41,14 @@ Partial Public Class SpreadSheetInput
                                       ByVal UseSelections As Boolean, ByVal NumberOfRows As Integer) As Boolean
         ' The function can be called from a worker thread. Invoke blocks until the UI thread has
         ' run the same call, and the arguments must be in parameter order. Any exception from that
-        ' call is swallowed, and this path always returns False because the result of Invoke is
-        ' never read.
+        ' call is swallowed, and this path then returns False.
         If Me.InvokeRequired Then
             ' "Invoke" the specified delegate.
             Dim d As New dAddRowEditSpread(AddressOf AddRowEditSpread)
             Try
                 ' The array order must match AddRowEditSpread(AutoRowValidFlg, UseSelections,
                 ' NumberOfRows), or the values will bind to the wrong parameters.
-                Me.Invoke(d, New Object() {AutoRowValidFlg, UseSelections, NumberOfRows})
+                Return CBool(Me.Invoke(d, New Object() {AutoRowValidFlg, UseSelections, NumberOfRows}))
             Catch ex As Exception
 
             End Try
@@ -122,7 +121,7 @@ Partial Public Class SpreadSheetInput
                         For cindex As Integer = 0 To cc - 1
                             If c < rowIdx Then
                                 Info.InputArray.Edit.Array.Cells(c, cindex) = TempInputCells(c, cindex)
-                            ElseIf c = rowIdx AndAlso c < Me.EditSpread.ActiveSheet.RowCount - 2 Then
+                            ElseIf c = rowIdx AndAlso (c < Me.EditSpread.ActiveSheet.RowCount - 2 OrElse c = 0) Then
                                 Info.InputArray.Edit.Array.Cells(c, cindex) = TempInputCells(c, cindex)
                             Else
                                 Info.InputArray.Edit.Array.Cells(c, cindex) = TempInputCells(c - 1, cindex)
@@ -133,7 +132,7 @@ Partial Public Class SpreadSheetInput
                         ' Rows(c) keeps describing Cells(c, *).
                         If c < rowIdx Then
                             Info.InputArray.Edit.Array.Rows(c) = TempInputRows(c)
-                        ElseIf c = rowIdx AndAlso c < Me.EditSpread.ActiveSheet.RowCount - 2 Then
+                        ElseIf c = rowIdx AndAlso (c < Me.EditSpread.ActiveSheet.RowCount - 2 OrElse c = 0) Then
                             Info.InputArray.Edit.Array.Rows(c) = TempInputRows(c)
                         Else
                             Info.InputArray.Edit.Array.Rows(c) = TempInputRows(c - 1)
@@ -260,10 +259,9 @@ Partial Public Class SpreadSheetInput
                         For index As Integer = 0 To Info.InputArray.Edit.EditWithMultipleSelections.Selection.Column.Length - 1
                             ' Copy selection column object to the Edit array
                             colIdx += 1
-                            ' The column slot is fixed at 1 while colIdx advances. Each pass
-                            ' writes the current selection's column into slot 1, so after the loop
-                            ' slot 1 holds the last selection's column settings.
-                            Info.InputArray.Edit.Array.SetColumn(1, Info.InputArray.Edit.EditWithMultipleSelections.Selection.Column(index))
+                            ' Each pass writes the current selection's column into the slot
+                            ' given by colIdx, matching its cell.
+                            Info.InputArray.Edit.Array.SetColumn(colIdx, Info.InputArray.Edit.EditWithMultipleSelections.Selection.Column(index))
                             ' Need to create CellStruct object so it can be used in this application
                             Dim cData As New InfoStruct.SpreadSheetStruct.CellStruct
                             cData.Settings(InfoStruct.Categories.Selection, _
@@ -304,9 +302,9 @@ Partial Public Class SpreadSheetInput
                     ' Continue with description
                     If Not IsNothing(Info.InputArray.Edit.EditWithMultipleSelections.Description.Column) AndAlso Info.InputArray.Edit.EditWithMultipleSelections.Description.Column.Initialized Then
                         colIdx += 1
-                        ' The description column always goes to slot 2, whatever colIdx the
-                        ' description cell receives.
-                        Info.InputArray.Edit.Array.SetColumn(2, Info.InputArray.Edit.EditWithMultipleSelections.Description.Column)
+                        ' The description column goes to the same colIdx the description cell
+                        ' receives.
+                        Info.InputArray.Edit.Array.SetColumn(colIdx, Info.InputArray.Edit.EditWithMultipleSelections.Description.Column)
                         ' Need to create CellStruct object so it can be used in this application
                         Dim cData As New InfoStruct.SpreadSheetStruct.CellStruct
                         cData.Settings(InfoStruct.Categories.Description, _
@@ -399,7 +397,7 @@ Partial Public Class SpreadSheetInput
                     If Not IsNothing(Info.InputArray.Edit.EditText.Selection.Column) Then
                         ' Copy selection column object to the Edit array
                         colIdx += 1
-                        ' The column slot is fixed at 1, as in the multiple-selection branch.
+                        ' The column slot is fixed at 1.
                         Info.InputArray.Edit.Array.SetColumn(1, Info.InputArray.Edit.EditText.Selection.Column(0))
                         ' Need to create CellStruct object so it can be used in this application
                         Dim cData As New InfoStruct.SpreadSheetStruct.CellStruct
@@ -540,7 +538,7 @@ Partial Public Class SpreadSheetInput
                     If Not IsNothing(Info.InputArray.Edit.EditTextWithEqual.Selection.Column) Then
                         ' Copy selection column object to the Edit array
                         colIdx += 1
-                        ' The column slot is fixed at 1, as in the other branches.
+                        ' The column slot is fixed at 1, as in the EditText branch.
                         Info.InputArray.Edit.Array.SetColumn(1, Info.InputArray.Edit.EditTextWithEqual.Selection.Column(0))
                         ' Need to create CellStruct object so it can be used in this application
                         cData = New InfoStruct.SpreadSheetStruct.CellStruct
