@@ -36,14 +36,16 @@ Partial Public Class SpreadSheetInput
 
             DeletedRowCount = 0
             Dim YStart As Integer = -1
+            Dim RowSelected(EditSpread.ActiveSheet.RowCount - 1) As Boolean
             ' A row counts once if any of its cells is selected. The last sheet row is never
             ' counted, so it is never removed here.
             For YLoop As Integer = 0 To EditSpread.ActiveSheet.RowCount - 2
                 For XLoop As Integer = 0 To EditSpread.ActiveSheet.ColumnCount - 1
                     If EditSpread.ActiveSheet.IsSelected(YLoop, XLoop) Then
                         DeletedRowCount += 1
-                        ' Only the lowest selected row and the count are kept, and RemoveRows
-                        ' takes one block from there. Example: rows 3, 4 and 5 selected give
+                        RowSelected(YLoop) = True
+                        ' The lowest selected row and the count are kept, and each selected row
+                        ' is marked for removal. Example: rows 3, 4 and 5 selected give
                         ' YStart 3 and a count of 3.
                         If (YLoop < YStart) Or (YStart = -1) Then
                             YStart = YLoop
@@ -59,9 +61,13 @@ Partial Public Class SpreadSheetInput
                     RowHeight(RowHeightLoop) = EditSpread.ActiveSheet.GetColumnWidth(RowHeightLoop)
                 Next
 
-                EditSpread.ActiveSheet.RemoveRows(YStart, DeletedRowCount)
-                ' The active cell moves to the row above the removed block, or stays on row 0 when
-                ' the block started at the top.
+                For RemoveLoop As Integer = RowSelected.Length - 1 To 0 Step -1
+                    If RowSelected(RemoveLoop) Then
+                        EditSpread.ActiveSheet.RemoveRows(RemoveLoop, 1)
+                    End If
+                Next
+                ' The active cell moves to the row above the first removed row, or stays on row 0
+                ' when that row was at the top.
                 If YStart = 0 Then
                     EditSpread.ActiveSheet.SetActiveCell(YStart, 0)
                 Else
@@ -110,7 +116,7 @@ Partial Public Class SpreadSheetInput
                                 FirstTime = False
                             End If
                             Info.InputArray.Edit.Array.Cells(XLoopNew, YLoop) = ArrayInputPresizeBackup(XLoop, YLoop)
-                        ElseIf XLoop >= (YStart + DeletedRowCount) Then
+                        ElseIf XLoop >= RowSelected.Length OrElse Not RowSelected(XLoop) Then
                             If FirstTime Then
                                 XLoopNew += 1
                                 Info.InputArray.Edit.Array.Rows(XLoopNew) = RowArrayInputPresizeBackup(XLoop)
@@ -426,12 +432,12 @@ Partial Public Class SpreadSheetInput
     End Sub
 
     Public Function SetupSpreadSheetInputForm(ByRef tbEditStatus As TextBox, PerformMouseCursors As Boolean, FrozenRowCount As Integer, FrozenColumnCount As Integer) As Boolean
-        ' Called off the UI thread, this marshals the call through Invoke and returns False,
-        ' whatever the UI-thread call returned. Errors from Invoke are ignored.
+        ' Called off the UI thread, this marshals the call through Invoke and returns what the
+        ' UI-thread call returned. Errors from Invoke give False.
         If Me.InvokeRequired Then
             Dim d As New dSetupSpreadSheetInputForm(AddressOf SetupSpreadSheetInputForm)
             Try
-                Me.Invoke(d, New Object() {tbEditStatus, PerformMouseCursors, FrozenRowCount, FrozenColumnCount})
+                Return CBool(Me.Invoke(d, New Object() {tbEditStatus, PerformMouseCursors, FrozenRowCount, FrozenColumnCount}))
             Catch ex As Exception
             End Try
         Else
@@ -498,6 +504,10 @@ Partial Public Class SpreadSheetInput
                 SetupEditSpread(tbEditStatus, FrozenRowCount, FrozenColumnCount)
 
             Catch ex As Exception
+                EditSpread.ResumeLayout()
+                If PerformMouseCursors Then
+                    ClassCursor.Instance.SetWindowsFormsCursorType(ClassCursor.SetCursorTypes.RestoreCurrentCursorAndClearSaveCursorCurrent)
+                End If
                 Return False
             End Try
 
