@@ -21,20 +21,20 @@ Partial Public Class SpreadSheetInput
     End Sub
 
     ''' <summary>
-    ''' Called off the UI thread, this marshals the update and then returns False, whatever the
-    ''' outcome, because the marshalled result is not passed back. Only a direct call on the UI
-    ''' thread returns the real True or False.
+    ''' Called off the UI thread, this marshals the update and returns its result, or False when
+    ''' the marshalled call throws.
     ''' </summary>
     Public Function UpdateSpreadSheetInputForm(ByRef tbEditStatus As TextBox, ByVal PerformMouseCursors As Boolean) As Boolean
 
         If Me.InvokeRequired Then
             Dim d As New dUpdateSpreadSheetInputForm(AddressOf UpdateSpreadSheetInputForm)
             Try
-                Me.Invoke(d, New Object() {tbEditStatus, PerformMouseCursors})
+                Return CBool(Me.Invoke(d, New Object() {tbEditStatus, PerformMouseCursors}))
             Catch ex As System.Exception
             End Try
         Else
 
+            Dim Succeeded As Boolean = True
             Try
                 EditSpread.SuspendLayout()
                 If PerformMouseCursors Then
@@ -43,7 +43,7 @@ Partial Public Class SpreadSheetInput
 
                 UpdateEditSpread(tbEditStatus)
             Catch ex As Exception
-                Return False
+                Succeeded = False
             End Try
 
             ' Errors from ResumeLayout and ClearSelection are ignored so that the cursor is still
@@ -57,7 +57,7 @@ Partial Public Class SpreadSheetInput
             If PerformMouseCursors Then
                 ClassCursor.Instance().SetWindowsFormsCursorType(ClassCursor.SetCursorTypes.RestoreCurrentCursorAndClearSaveCursorCurrent)
             End If
-            Return True
+            Return Succeeded
 
         End If
 
@@ -358,7 +358,7 @@ Partial Public Class SpreadSheetInput
 
         'Text
         'Update Text in cellFP
-        cellFP.Text = Info.InputArray.Controls.Array.Cells(RowIdx, ColumnIdx).Text.Value.Current
+        If IsNothing(comboboxct) Then cellFP.Text = Info.InputArray.Controls.Array.Cells(RowIdx, ColumnIdx).Text.Value.Current
 
         'Update Note in cellFP
         cellFP.Note = Info.InputArray.Controls.Array.Cells(RowIdx, ColumnIdx).Note
