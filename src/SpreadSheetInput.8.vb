@@ -150,9 +150,11 @@ Partial Public Class SpreadSheetInput
             Next
 
             ' Path.GetDirectoryName throws on an empty string in .NET Framework, hence the guard.
-            ' It returns Nothing for a root such as "C:\".
+            ' It returns Nothing for a root such as "C:\". The "|" that the code keeps is not a
+            ' valid path character, so the folder is looked up with a stand-in of the same length.
             If text.Length > 0 Then
-                strFoldername = Path.GetDirectoryName(text)
+                strFoldername = Path.GetDirectoryName(text.Replace("|"c, "_"c))
+                If Not IsNothing(strFoldername) Then strFoldername = text.Substring(0, strFoldername.Length)
             End If
 
             Dim charsFileName() As Char = Path.GetInvalidFileNameChars()
@@ -162,9 +164,9 @@ Partial Public Class SpreadSheetInput
             ' Nothing here means the text is a root or was empty, so the whole cell text is
             ' treated as the file name.
             If IsNothing(strFoldername) Then
-                strFilename = EditSpread.Sheets(0).Cells(e.Row, e.Column).Text
+                strFilename = text
             Else
-                strFilename = EditSpread.Sheets(0).Cells(e.Row, e.Column).Text.Substring(strFoldername.Length)
+                strFilename = text.Substring(strFoldername.Length)
             End If
 
             If strFilename.Length > 0 AndAlso strFilename.Substring(0, 1) = "\" Then
