@@ -375,8 +375,7 @@ Partial Public Class SpreadSheetInput
     ''' </summary>
     Public Shared Function EditCellInTextEditor(EditText As String, TitleText As String, TextReadOnly As Boolean) As String
         Dim ReturnString As String
-        ReturnString = EditText.Replace("|", vbCrLf)
-        ReturnString = EditText.Replace(",", ";")
+        ReturnString = EditText
         ' Setting this on every call means the scroll bars do not depend on anything an earlier
         ' call left on the shared form.
         TextEditor.tbTextEditor.ScrollBars = RichTextBoxScrollBars.ForcedBoth
