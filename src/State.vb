@@ -673,6 +673,9 @@ Public Class ControlsSpreadIndicator
     g.FillRectangle(b3, x, y, width, 2) ' top hor
     g.FillRectangle(b1, x + width - 1, y, 2, height) 'right vert
     g.FillRectangle(b2, x, y + height - 1, width, 2) ' bottom hor
+    b1.Dispose()
+    b2.Dispose()
+    b3.Dispose()
   End Sub
 
 End Class
