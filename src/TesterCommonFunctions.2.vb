@@ -24,7 +24,7 @@ Partial Module TesterCommonFunctions
             If IsExcelEquation = True Then
                 WorkString = EquationConvertHexNumbers(WorkString)
                 'If there was an Error with Hex Number string, need to stop now.  
-                If WorkString.ToUpper.Contains(UCase("Error")) = True Then
+                If WorkString.StartsWith("Error:") = True Then
                     Result = WorkString
                     Return Result
                 End If
@@ -44,12 +44,12 @@ Partial Module TesterCommonFunctions
                                 ' must have its placeholder or an error is returned; Nothing
                                 ' entries are skipped.
                                 If WorkString.Contains("[X" & idx.ToString).Equals(True) Then
-                                    ' Values above 9.99999991E+27 are clamped to that bound, which
-                                    ' lies inside the Decimal range CDec needs.
+                                    ' Values above 9.99999991E+27 or below -9.99999991E+27 are clamped
+                                    ' to the nearer bound, which lies inside the Decimal range CDec needs.
                                     If Val(X(idx)) > Val("9.99999991E+27") Then
                                         WorkString = WorkString.Replace("[X" & idx.ToString & "]", CDec("9.99999991E+27").ToString)
-                                    ElseIf Val(X(idx)) < 0 AndAlso Val(X(idx)) > Val("9.99999991E-27") Then
-                                        WorkString = WorkString.Replace("[X" & idx.ToString & "]", CDec("9.99999991E-27").ToString)
+                                    ElseIf Val(X(idx)) < Val("-9.99999991E+27") Then
+                                        WorkString = WorkString.Replace("[X" & idx.ToString & "]", CDec("-9.99999991E+27").ToString)
                                     Else
                                         ' CDec writes the value without exponent, e.g. "2.5E+2"
                                         ' becomes "250". It throws on non-numeric text, and the
@@ -73,15 +73,15 @@ Partial Module TesterCommonFunctions
                 'If there is a PI or E use the decimal value for them - Need to do this because the
                 'Excel engine doesn't evaluate PI or E in the equation
                 If Text.RegularExpressions.Regex.IsMatch(WorkString, "(?:\W|^)(PI)(?:\W|$)") = True Then
-                    ' Once one standalone PI is found, Replace swaps every PI in the string,
-                    ' including any inside longer names.
-                    WorkString = WorkString.Replace("PI", PI.ToString)
+                    ' Every standalone PI, with or without its empty brackets, is swapped for its
+                    ' value; PI inside longer names is left alone.
+                    WorkString = Text.RegularExpressions.Regex.Replace(WorkString, "(?<!\w)PI(?!\w)(\(\))?", PI.ToString)
                 End If
                 If Text.RegularExpressions.Regex.IsMatch(WorkString, "(?:\W|^)(E)(?:\W|$)") = True Then
-                    ' Once one standalone E is found, Replace swaps every letter E in the string.
+                    ' Every standalone E is swapped for its value; E inside longer names is left alone.
                     ' This must run after hex literals and [X#] values have become plain digits,
                     ' which carry no E.
-                    WorkString = WorkString.Replace("E", Math.E.ToString)
+                    WorkString = Text.RegularExpressions.Regex.Replace(WorkString, "(?<!\w)E(?!\w)", Math.E.ToString)
                 End If
                 'First we find if we have to perform one of the bitwise operations (BITAND, BITOR, BITXOR, BITSHIFTLEFT, or BITSHIFTRIGHT)
                 Do While WorkString.Contains("BITAND") OrElse WorkString.Contains("BITOR") OrElse WorkString.Contains("BITXOR") OrElse WorkString.Contains("BITLSHIFT") OrElse WorkString.Contains("BITRSHIFT")
@@ -131,9 +131,9 @@ Partial Module TesterCommonFunctions
 
                     'Now should have something like "X,Y)[more equation stuff] or X,Y) Now extract parameters until the later of a ")" or ","
                     If RemainingContent.Contains(",") = True Then
-                        ' Only the first two comma pieces are used. Anything after a later comma
-                        ' in the equation is not carried into RemainingContent.
-                        ParseResults = RemainingContent.Split(","c)
+                        ' The text is split at the first comma outside brackets, so later commas
+                        ' stay in the second piece and are carried into RemainingContent.
+                        ParseResults = SplitAtTopLevel(RemainingContent, ","c)
                         If ParseResults.Length < 2 Then
                             'Error with arguments - Should never happen!
                             Exit Do
@@ -141,14 +141,13 @@ Partial Module TesterCommonFunctions
                             BitWiseStruc(BitWiseStrucIdx).LeftEquation = ParseResults(0).Trim
                             If ParseResults(1).Contains(")") Then ' Then its either ",Y)..." or ",Y"
                                 'First split the ")"
-                                ParseResults2 = ParseResults(1).Trim.Split(")"c)
+                                ParseResults2 = SplitAtTopLevel(ParseResults(1).Trim, ")"c)
 
                                 BitWiseStruc(BitWiseStrucIdx).RightEquation = ParseResults2(0).Trim
                                 'Now save remaining good stuff in ParseResults2 to RemainingContent
                                 If ParseResults2.Length > 1 Then
                                     RemainingContent = ""
-                                    ' Rebuilds the text after the first ")" by putting back the
-                                    ' ")" characters that Split removed. Example: "10)+(2*3))"
+                                    ' Takes the text after the ")" that closes the call. Example: "10)+(2*3))"
                                     ' yields Right "10" and remainder "+(2*3))".
                                     For idxStart = 1 To ParseResults2.Length - 1 ' We want to start at 1, not zero here because if ParseResults2 length > 1
                                         ' Then  there also was a ")" in the right eqn. ParseResult(0) contains
@@ -302,6 +301,22 @@ Partial Module TesterCommonFunctions
 
         Return Result
     End Function
+    ' Splits Value at the first Separator that is not inside brackets. Returns one piece when
+    ' there is none.
+    Private Function SplitAtTopLevel(ByVal Value As String, ByVal Separator As Char) As String()
+        Dim depth As Integer = 0
+        For i As Integer = 0 To Value.Length - 1
+            If Value(i) = Separator AndAlso depth = 0 Then
+                Return New String() {Value.Substring(0, i), Value.Substring(i + 1)}
+            End If
+            If Value(i) = "("c Then
+                depth += 1
+            ElseIf Value(i) = ")"c Then
+                depth -= 1
+            End If
+        Next
+        Return New String() {Value}
+    End Function
     ' ****************************************************************************
     'SUMMARY:       Used to convert any hex numbers declared in Excel format: 0x####
     '               or VB.NET Format: &H#### into an integer value
@@ -366,6 +381,9 @@ Partial Module TesterCommonFunctions
                         Dim HexNum As String
                         HexNum = WorkString.Substring(idxStart - 1, WorkString.Length - (idxStart - 1))
                         WorkString = WorkString.Substring(0, idxStart - 1) & Val32(HexNum).ToString
+                    Else
+                        ' No hex digit follows, so no literal is left to convert.
+                        Exit Do
                     End If
                 End If
             Loop
@@ -387,13 +405,13 @@ Partial Module TesterCommonFunctions
            AndAlso test01.Length > 4 Then
             'Instr is one based, not zero based - think of it as strings start at "1st" char, not 0th char
             Dim idxStart As Integer = InStr(test01, "(")
-            ' idxStart - 1 is the zero-based index of the "(" just found, so the test below passes
-            ' whenever it is reached. Any text over four characters holding both brackets counts
-            ' as a formula.
+            ' idxStart - 2 is the zero-based index of the character before the "(" just found.
+            ' Text holding both brackets counts as a formula only with a function name or an
+            ' operator.
             If idxStart > 0 Then
                 'If the character is not a space and not a number then it is a function
                 'ie: ABC(a,d)
-                If test01.Substring(idxStart - 1, 1) <> " " AndAlso IsNumeric(test01.Substring(idxStart - 1, 1)) = False Then
+                If idxStart = 1 OrElse (test01.Substring(idxStart - 2, 1) <> " " AndAlso IsNumeric(test01.Substring(idxStart - 2, 1)) = False) Then
                     UseExcel = True
                 ElseIf test01.Contains("+") = True OrElse test01.Contains("-") = True OrElse
                     test01.Contains("*") = True OrElse test01.Contains("/") = True OrElse
@@ -436,7 +454,7 @@ Partial Module TesterCommonFunctions
 
             log = New System.IO.StreamWriter(Filestream)
             If DirectLabels.Length > 0 Then log.WriteLine(DirectLabels)
-            csvTempStr = Format(Now, "MM/dd/yyyy") & "," & Format(Now, "HH:mm:ss.fff") & "," & Equation & ","
+            csvTempStr = Format(Now, "MM/dd/yyyy") & "," & Format(Now, "HH:mm:ss.fff") & "," & Replace(Equation, ",", ";") & ","
 
             If IsNothing(X) = True OrElse X.Length = 0 Then
                 csvTempStr &= "None,"
@@ -444,9 +462,9 @@ Partial Module TesterCommonFunctions
                 Dim idx As Integer
                 For idx = 0 To X.Length - 1
                     If idx = X.Length - 1 Then
-                        csvTempStr &= X(idx) & ","
+                        csvTempStr &= Replace(X(idx), ",", ";") & ","
                     Else
-                        csvTempStr &= X(idx) & ": ,"
+                        csvTempStr &= Replace(X(idx), ",", ";") & ": ,"
                     End If
                 Next
             End If
