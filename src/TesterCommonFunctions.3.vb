@@ -27,12 +27,12 @@ Partial Module TesterCommonFunctions
             ' replaced by a bound when it falls outside Min..Max; for example, with Min 0 and Max
             ' 100, "250" becomes "100". Val reads only a leading number, so text it cannot read
             ' counts as 0 and, with Min above 0, is replaced by Min.
-            If EncodeByByteValues.Min <> EncodeByByteValues.Max OrElse EncodeByByteValues.Min <> 0.0 Then
+            If (EncodeByByteValues.Min <> EncodeByByteValues.Max OrElse EncodeByByteValues.Min <> 0.0) AndAlso Not (EncodeByByteValues.EncodeAndDecodeType = 47 AndAlso Not IsNothing(EncodeByByteValues.ValueDescriptions)) Then
                 ' Only an upper-case "0X" prefix becomes a &H literal here, since SetValue is not
                 ' upper-cased at this point. An empty or blank SetValue becomes Min.
-                If Val(EncodeByByteValues.SetValue.Replace("0X", "&H")) < EncodeByByteValues.Min OrElse EncodeByByteValues.SetValue.Trim.Length = 0 Then
+                If Val(EncodeByByteValues.SetValue.ToUpper.Replace("0X", "&H")) < EncodeByByteValues.Min OrElse EncodeByByteValues.SetValue.Trim.Length = 0 Then
                     EncodeByByteValues.SetValue = EncodeByByteValues.Min.ToString
-                ElseIf Val(EncodeByByteValues.SetValue.Replace("0X", "&H")) > EncodeByByteValues.Max Then
+                ElseIf Val(EncodeByByteValues.SetValue.ToUpper.Replace("0X", "&H")) > EncodeByByteValues.Max Then
                     EncodeByByteValues.SetValue = EncodeByByteValues.Max.ToString
                 End If
             End If
@@ -710,7 +710,7 @@ Partial Module TesterCommonFunctions
                 If EncodeByByteValues.DLC > 0 Then
                     ReDim Preserve DataBytes(EncodeByByteValues.DLC - 1)
                 ElseIf EncodeByByteValues.Length = -1 AndAlso TempStr.Length > 0 Then
-                    ReDim Preserve DataBytes(EncodeParameters.ByteIdx + 1 + TempStr.Length - 1)
+                    ReDim Preserve DataBytes(EncodeParameters.ByteIdx + 1 + 8 - 1)
                 ElseIf EncodeByByteValues.Length > 0 Then
                     ReDim Preserve DataBytes(EncodeParameters.ByteIdx + 1 + EncodeByByteValues.Length - 1)
                 End If
@@ -1116,7 +1116,7 @@ Partial Module TesterCommonFunctions
                 TempStr = TempStr.Replace(" ", "")
 
                 If TempStr.Length > 2 AndAlso TempStr.Substring(0, 2) = "0X" Then
-                    Dim TempValue As Double = Val(TempStr.Substring(2, TempStr.Length - 2))
+                    Dim TempValue As Double = Val("&H" & TempStr.Substring(2, TempStr.Length - 2))
                     TempStr = TempValue.ToString
                 End If
 
