@@ -159,12 +159,12 @@ Partial Module TesterCommonFunctions
         EncodeParameters.LastByteIdx = EncodeParameters.ByteIdx
         Try
             ' Min = Max = 0 means no range is set, so no clamping is done.
-            If EncodeByBitValues.Min <> EncodeByBitValues.Max OrElse EncodeByBitValues.Min <> 0 Then
-                ' An empty SetValue falls back to Min. Only an upper-case "0X" prefix is turned
+            If IsNothing(EncodeByBitValues.ValueDescriptions) AndAlso (EncodeByBitValues.Min <> EncodeByBitValues.Max OrElse EncodeByBitValues.Min <> 0) Then
+                ' An empty SetValue falls back to Min. A "0X" prefix in either case is turned
                 ' into "&H" here, which is what lets Val read the value as hex.
-                If (Val(EncodeByBitValues.SetValue.Replace("0X", "&H")) < EncodeByBitValues.Min) OrElse EncodeByBitValues.SetValue.Trim.Length = 0 Then
+                If (Val(EncodeByBitValues.SetValue.ToUpper.Replace("0X", "&H")) < EncodeByBitValues.Min) OrElse EncodeByBitValues.SetValue.Trim.Length = 0 Then
                     EncodeByBitValues.SetValue = EncodeByBitValues.Min.ToString
-                ElseIf Val(EncodeByBitValues.SetValue.Replace("0X", "&H")) > EncodeByBitValues.Max Then
+                ElseIf Val(EncodeByBitValues.SetValue.ToUpper.Replace("0X", "&H")) > EncodeByBitValues.Max Then
                     EncodeByBitValues.SetValue = EncodeByBitValues.Max.ToString
                 End If
             End If
@@ -195,6 +195,8 @@ Partial Module TesterCommonFunctions
                 If Not Found Then
                     EncodeByBitValues.SetValue = "0"
                 End If
+            ElseIf EncodeByBitValues.ValueType <> ValueTypes.HexAscii AndAlso EncodeByBitValues.SetValue.Trim.ToUpper.StartsWith("0X") Then
+                EncodeByBitValues.SetValue = Val(EncodeByBitValues.SetValue.Trim.ToUpper.Replace("0X", "&H")).ToString
             End If
 
             If EncodeByBitValues.Length > 0 Then
@@ -243,9 +245,9 @@ Partial Module TesterCommonFunctions
                     EncodeByBitValues.SetValue = DLC.ToString
                 End If
 
-                ' A fixed DLC sets the array size. Otherwise the array grows only when this field
-                ' reaches past every earlier field. Preserve keeps the bits written by earlier
-                ' fields.
+                ' A fixed DLC sets the array size. Otherwise the array grows when this field
+                ' reaches past every earlier field, or when an Intel field runs past its end.
+                ' Preserve keeps the bits written by earlier fields.
                 If EncodeByBitValues.DLC > 0 Then
                     ReDim Preserve DataBytes(EncodeByBitValues.DLC - 1)
                 Else
@@ -257,11 +259,15 @@ Partial Module TesterCommonFunctions
                         End If
                         EncodeParameters.startByteCnt = startByteCnt
                     End If
+                    Dim endByteIdx As Integer = If(EncodeByBitValues.ByteOrder.ToUpper = UCase("Motorola"), EncodeParameters.ByteIdx, (If(EncodeByBitValues.StartBit > -1, EncodeByBitValues.StartBit, EncodeParameters.StartBit) + EncodeByBitValues.Length - 1) \ 8)
+                    If IsNothing(DataBytes) OrElse DataBytes.Length <= endByteIdx Then
+                        ReDim Preserve DataBytes(endByteIdx)
+                    End If
                 End If
 
                 'Calc Start Bit Value
                 m = 1
-                For i = 0 To (EncodeByBitValues.StartBit - (EncodeParameters.ByteIdx * 8)) - 1
+                For i = 0 To (If(EncodeByBitValues.StartBit > -1, EncodeByBitValues.StartBit, EncodeParameters.StartBit) - (EncodeParameters.ByteIdx * 8)) - 1
                     m += m
                 Next i
                 BitMask = 1
