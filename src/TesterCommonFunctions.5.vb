@@ -230,6 +230,8 @@ Partial Module TesterCommonFunctions
                             Exit Do
                         Else
                             DataStr &= Chr(DecodeByByteValues.DecodeData(DecodeParameters.ByteIdx))
+                            ValueUpd.Decoded &= Hex(DecodeByByteValues.DecodeData(DecodeParameters.ByteIdx)).PadLeft(2, "0") & " "
+                            If ValueUpd.ByteIdx = -1 Then ValueUpd.ByteIdx = DecodeParameters.ByteIdx
                             Offset += 1
                             If Offset >= 4 Then Offset = 0
                         End If
@@ -1315,7 +1317,7 @@ Partial Module TesterCommonFunctions
                     Next Idx
                     If DecodeByByte = False Then
                         If DataStr1.Length < 16 Then
-                            DataStr1 = DataStr1.PadLeft(16 - DataStr1.Length, "0")
+                            DataStr1 = DataStr1.PadRight(16, "0")
                         End If
                         Dim MyDataStr As String = ""
                         ' This reverses the byte pairs of DataStr1, so "A1B2C3" becomes "C3B2A1".
@@ -1332,7 +1334,7 @@ Partial Module TesterCommonFunctions
                         ' a Double.
                         If DecodeByByteValues.Formula.Length > 0 AndAlso Not DecodeByByteValues.Formula.ToUpper.Contains(UCase("M0x")) Then
                             Dim DataStr1Array(0) As String
-                            If DecodeByByteValues.EncodeAndDecodeType = 7 Then
+                            If DecodeByByteValues.EncodeAndDecodeType = 19 Then
                                 DataStr1Array(0) = System.Convert.ToUInt64(DataStr1, 16).ToString(DecodeByByteValues.FixDecimalPlacesScaledString)
                             Else
                                 DataStr1Array(0) = Val("&H" & DataStr1).ToString
@@ -1371,7 +1373,7 @@ Partial Module TesterCommonFunctions
                                 ValueUpd.Actual &= ValueUpd._Error.Text
                             End If
 
-                        ElseIf DecodeByByteValues.EncodeAndDecodeType = 7 Then
+                        ElseIf DecodeByByteValues.EncodeAndDecodeType = 19 Then
                             ValueUQ64 = System.Convert.ToUInt64(DataStr1, 16)
                             ValueUpd.Actual = ValueUQ64.ToString(DecodeByByteValues.FixDecimalPlacesScaledString)
                             ValueUpd.Type = ClassGARVIDEX.DataTypeEnum.NumberU64     ' Return Byte Byte Array ExtendedData in ASCII String
@@ -1387,11 +1389,11 @@ Partial Module TesterCommonFunctions
                         End If
 
                     Else
-                        If DecodeByByteValues.EncodeAndDecodeType = 6 Then
+                        If DecodeByByteValues.EncodeAndDecodeType = 18 Then
                             ValueUpd._Error.Text = "DecodeByte:UINT64RevOrder: Data: " & DataStr1 & " RawData: " & ValueUpd.Decoded
                             ValueUpd._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
                             ValueUpd.Actual &= ValueUpd._Error.Text
-                        ElseIf DecodeByByteValues.EncodeAndDecodeType = 7 Then
+                        ElseIf DecodeByByteValues.EncodeAndDecodeType = 19 Then
                             ValueUpd._Error.Text = "DecodeByte:UINT64DRevOrder: Data: " & DataStr1 & " RawData: " & ValueUpd.Decoded
                             ValueUpd._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
                             ValueUpd.Actual &= ValueUpd._Error.Text
@@ -1426,7 +1428,7 @@ Partial Module TesterCommonFunctions
                     Next Idx
                     If DecodeByByte = False Then
                         If DataStr1.Length < 16 Then
-                            DataStr1 = DataStr1.PadLeft(16 - DataStr1.Length, "0")
+                            DataStr1 = DataStr1.PadRight(16, "0")
                         End If
                         Dim MyDataStr As String = ""
                         ' The same pairwise reversal as in the Motorola branch is applied.
@@ -1437,7 +1439,7 @@ Partial Module TesterCommonFunctions
                         DataStr1 = MyDataStr
                         If DecodeByByteValues.Formula.Length > 0 AndAlso Not DecodeByByteValues.Formula.ToUpper.Contains(UCase("M0x")) Then
                             Dim DataStr1Array(0) As String
-                            If DecodeByByteValues.EncodeAndDecodeType = 7 Then
+                            If DecodeByByteValues.EncodeAndDecodeType = 19 Then
                                 DataStr1Array(0) = System.Convert.ToUInt64(DataStr1, 16).ToString(DecodeByByteValues.FixDecimalPlacesScaledString)
                             Else
                                 DataStr1Array(0) = Val("&H" & DataStr1).ToString
@@ -1476,7 +1478,7 @@ Partial Module TesterCommonFunctions
                                 ValueUpd.Actual &= ValueUpd._Error.Text
                             End If
 
-                        ElseIf DecodeByByteValues.EncodeAndDecodeType = 7 Then
+                        ElseIf DecodeByByteValues.EncodeAndDecodeType = 19 Then
                             ValueUQ64 = System.Convert.ToUInt64(DataStr1, 16)
                             ValueUpd.Actual = ValueUQ64.ToString(DecodeByByteValues.FixDecimalPlacesScaledString)
                             ValueUpd.Type = ClassGARVIDEX.DataTypeEnum.NumberU64     ' Return Byte Byte Array ExtendedData in ASCII String
@@ -1490,11 +1492,11 @@ Partial Module TesterCommonFunctions
                             ValueUpd._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.None
                         End If
                     Else
-                        If DecodeByByteValues.EncodeAndDecodeType = 6 Then
+                        If DecodeByByteValues.EncodeAndDecodeType = 18 Then
                             ValueUpd._Error.Text = "DecodeByte:UINT64RevOrder: Data: " & DataStr1 & " RawData: " & ValueUpd.Decoded
                             ValueUpd._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
                             ValueUpd.Actual &= ValueUpd._Error.Text
-                        ElseIf DecodeByByteValues.EncodeAndDecodeType = 7 Then
+                        ElseIf DecodeByByteValues.EncodeAndDecodeType = 19 Then
                             ValueUpd._Error.Text = "DecodeByte:UINT64DRevOrder: Data: " & DataStr1 & " RawData: " & ValueUpd.Decoded
                             ValueUpd._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
                             ValueUpd.Actual &= ValueUpd._Error.Text
@@ -1518,12 +1520,12 @@ Partial Module TesterCommonFunctions
                 ' The loop count is the whole buffer length, whatever the value of Start.
                 For Offset As Integer = 0 To DecodeByByteValues.DecodeData.Length - 1
                     DecodeParameters.ByteIdx += 1
-                    DataStr &= Hex(DecodeByByteValues.DecodeData(DecodeParameters.ByteIdx)).PadLeft(2, "0")
-                    ValueUpd.Decoded &= Hex(DecodeByByteValues.DecodeData(DecodeParameters.ByteIdx)).PadLeft(2, "0") & " "
-                    If ValueUpd.ByteIdx = -1 Then ValueUpd.ByteIdx = DecodeParameters.ByteIdx
                     If DecodeParameters.ByteIdx >= DecodeByByteValues.DecodeData.Length Then
                         Exit For
                     End If
+                    DataStr &= Hex(DecodeByByteValues.DecodeData(DecodeParameters.ByteIdx)).PadLeft(2, "0")
+                    ValueUpd.Decoded &= Hex(DecodeByByteValues.DecodeData(DecodeParameters.ByteIdx)).PadLeft(2, "0") & " "
+                    If ValueUpd.ByteIdx = -1 Then ValueUpd.ByteIdx = DecodeParameters.ByteIdx
                 Next Offset
 
                 If DecodeByByte = False Then
@@ -1547,6 +1549,9 @@ Partial Module TesterCommonFunctions
                 DecodeByByte = False
                 For Offset As Integer = 0 To DecodeByByteValues.DecodeData.Length - 1
                     DecodeParameters.ByteIdx += 1
+                    If DecodeParameters.ByteIdx >= DecodeByByteValues.DecodeData.Length Then
+                        Exit For
+                    End If
                     DataStr &= Hex(DecodeByByteValues.DecodeData(DecodeParameters.ByteIdx)).PadLeft(2, "0")
                     ValueUpd.Decoded &= Hex(DecodeByByteValues.DecodeData(DecodeParameters.ByteIdx)).PadLeft(2, "0") & " "
                     If ValueUpd.ByteIdx = -1 Then ValueUpd.ByteIdx = DecodeParameters.ByteIdx
@@ -1705,7 +1710,7 @@ Partial Module TesterCommonFunctions
                         ' For example, "11223344" becomes "44332211".
                         If DecodeByByteValues.EncodeAndDecodeType = 25 Then ' Make ASCII Byte String 8 Bytes Long
                             If DataStr.Length < 16 Then
-                                DataStr = DataStr.PadLeft(16 - DataStr.Length, "0")
+                                DataStr = DataStr.PadRight(16, "0")
                             End If
                             HexStr = ""
                             For J = DataStr.Length - 2 To 0 Step -2
@@ -1717,7 +1722,7 @@ Partial Module TesterCommonFunctions
                             ' For types 21 to 23 and 26, data longer than 8 digits keeps its first
                             ' 8, which are the first 4 bytes read, before reversal.
                             If DataStr.Length < 8 Then
-                                DataStr = DataStr.PadLeft(8 - DataStr.Length, "0")
+                                DataStr = DataStr.PadRight(8, "0")
                             ElseIf DataStr.Length > 8 Then
                                 DataStr = DataStr.Substring(0, 8)
                             End If
@@ -1730,7 +1735,7 @@ Partial Module TesterCommonFunctions
                             ' For types 24 and 27, data longer than 4 digits keeps its first 4,
                             ' which are the first 2 bytes read, before reversal.
                             If DataStr.Length < 4 Then
-                                DataStr = DataStr.PadLeft(4 - DataStr.Length, "0")
+                                DataStr = DataStr.PadRight(4, "0")
                             ElseIf DataStr.Length > 4 Then
                                 DataStr = DataStr.Substring(0, 4)
                             End If
@@ -1873,7 +1878,7 @@ Partial Module TesterCommonFunctions
                             Else
                                 ' CInt below rounds a fractional value to the nearest index, with
                                 ' halves going to the even index.
-                                If ValueDbl > DecodeByByteValues.ValueDescriptions.Length - 1 Then
+                                If ValueDbl > DecodeByByteValues.ValueDescriptions.Length - 1 OrElse CInt(ValueDbl) < 0 Then
                                     ValueUpd._Error.Text = "DecodeByte:Motorola: StateIdx exceeds ArrayLength: Read: " & ValueDbl.ToString & " Expected<" & DecodeByByteValues.ValueDescriptions.Length.ToString & " RawData: " & ValueUpd.Decoded
                                     ValueUpd._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
                                     ValueUpd.Actual &= ValueUpd._Error.Text
@@ -1985,7 +1990,7 @@ Partial Module TesterCommonFunctions
                         ' read in ascending index order.
                         If DecodeByByteValues.EncodeAndDecodeType = 25 Then ' Make ASCII Byte String 8 Bytes Long
                             If DataStr.Length < 16 Then
-                                DataStr = DataStr.PadLeft(16 - DataStr.Length, "0")
+                                DataStr = DataStr.PadRight(16, "0")
                             End If
                             HexStr = ""
                             For J = DataStr.Length - 2 To 0 Step -2
@@ -1996,7 +2001,7 @@ Partial Module TesterCommonFunctions
                         ElseIf DecodeByByteValues.EncodeAndDecodeType = 26 OrElse _
                             DecodeByByteValues.EncodeAndDecodeType = 21 OrElse DecodeByByteValues.EncodeAndDecodeType = 22 OrElse DecodeByByteValues.EncodeAndDecodeType = 23 Then 'Make ASCII Byte String 4 Bytes Long
                             If DataStr.Length < 8 Then
-                                DataStr = DataStr.PadLeft(8 - DataStr.Length, "0")
+                                DataStr = DataStr.PadRight(8, "0")
                             ElseIf DataStr.Length > 8 Then
                                 DataStr = DataStr.Substring(0, 8)
                             End If
@@ -2009,7 +2014,7 @@ Partial Module TesterCommonFunctions
 
                         ElseIf DecodeByByteValues.EncodeAndDecodeType = 27 OrElse DecodeByByteValues.EncodeAndDecodeType = 24 Then 'Make ASCII Byte String 2 Bytes Long
                             If DataStr.Length < 4 Then
-                                DataStr = DataStr.PadLeft(4 - DataStr.Length, "0")
+                                DataStr = DataStr.PadRight(4, "0")
                             ElseIf DataStr.Length > 4 Then
                                 DataStr = DataStr.Substring(0, 4)
                             End If
@@ -2124,7 +2129,7 @@ Partial Module TesterCommonFunctions
                             Else
                                 ' CInt below rounds a fractional value to the nearest index, with
                                 ' halves going to the even index.
-                                If ValueDbl > DecodeByByteValues.ValueDescriptions.Length - 1 Then
+                                If ValueDbl > DecodeByByteValues.ValueDescriptions.Length - 1 OrElse CInt(ValueDbl) < 0 Then
                                     ValueUpd._Error.Text = "DecodeByte:Intel: StateIdx exceeds ArrayLength: Read: " & ValueDbl.ToString & " Expected<" & DecodeByByteValues.ValueDescriptions.Length.ToString & " RawData: " & ValueUpd.Decoded
                                     ValueUpd._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
                                     ValueUpd.Actual &= ValueUpd._Error.Text
