@@ -70,13 +70,14 @@ Partial Module TesterCommonFunctions
 
 				tmpMultiplexValue = 0
 				MultiplexMask = 1
+				tmpMultiplexByteIdx = DecodeByBitValues.MultiplexStart
 
 				For TmpIdx = 0 To DecodeByBitValues.MultiplexLength - 1
 
 					' The multiplexor value is built from the byte at MultiplexStart, starting
 					' at its bit 0 (BitMask is still 1 from its declaration), least
 					' significant bit first.
-					If (DecodeByBitValues.DataBytes(DecodeByBitValues.MultiplexStart) And BitMask) = BitMask Then _
+					If (DecodeByBitValues.DataBytes(tmpMultiplexByteIdx) And BitMask) = BitMask Then _
 					 tmpMultiplexValue += MultiplexMask
 
 					If MultiplexMask < UInt64.MaxValue / 2 Then
@@ -86,9 +87,9 @@ Partial Module TesterCommonFunctions
 							BitMask = 1
 							' LastByteIdx records the byte just used up. The ByField check at
 							' the top clears it on the next call.
-							DecodeParameters.LastByteIdx = DecodeParameters.ByteIdx
-							DecodeParameters.ByteIdx -= 1
-							If DecodeParameters.ByteIdx < 0 Then
+							DecodeParameters.LastByteIdx = tmpMultiplexByteIdx
+							tmpMultiplexByteIdx -= 1
+							If tmpMultiplexByteIdx < 0 AndAlso TmpIdx < DecodeByBitValues.MultiplexLength - 1 Then
 								d = True
 								Exit For
 							End If
@@ -97,9 +98,9 @@ Partial Module TesterCommonFunctions
 						BitMask *= 2
 						If BitMask > 128 Then
 							BitMask = 1
-							DecodeParameters.LastByteIdx = DecodeParameters.ByteIdx
-							DecodeParameters.ByteIdx -= 1
-							If DecodeParameters.ByteIdx < 0 Then
+							DecodeParameters.LastByteIdx = tmpMultiplexByteIdx
+							tmpMultiplexByteIdx -= 1
+							If tmpMultiplexByteIdx < 0 AndAlso TmpIdx < DecodeByBitValues.MultiplexLength - 1 Then
 								d = True
 							End If
 						End If
@@ -171,7 +172,7 @@ Partial Module TesterCommonFunctions
 								BitMask = 1
 								DecodeParameters.LastByteIdx = DecodeParameters.ByteIdx
 								DecodeParameters.ByteIdx -= 1
-								If DecodeParameters.ByteIdx < 0 Then
+								If DecodeParameters.ByteIdx < 0 AndAlso TmpIdx < DecodeByBitValues.MultiplexLength - 1 Then
 									d = True
 									Exit For
 								End If
@@ -182,7 +183,7 @@ Partial Module TesterCommonFunctions
 								BitMask = 1
 								DecodeParameters.LastByteIdx = DecodeParameters.ByteIdx
 								DecodeParameters.ByteIdx -= 1
-								If DecodeParameters.ByteIdx < 0 Then
+								If DecodeParameters.ByteIdx < 0 AndAlso TmpIdx < DecodeByBitValues.MultiplexLength - 1 Then
 									d = True
 								End If
 							End If
@@ -216,9 +217,9 @@ Partial Module TesterCommonFunctions
 							d = False
 							For TmpIdx = 0 To DecodeByBitValues.Length - 1
 
-								' The multiplexed paths bound ByteIdx to 0..7, an eight-byte
+								' This multiplexed path bounds ByteIdx to 0..7, an eight-byte
 								' frame, rather than to DataBytes.Length.
-								If DecodeParameters.ByteIdx < 0 OrElse DecodeParameters.ByteIdx > 7 Then
+								If DecodeParameters.ByteIdx < 0 OrElse DecodeParameters.ByteIdx >= DecodeByBitValues.DataBytes.Length Then
 									d = True
 									Exit For
 								End If
@@ -357,7 +358,7 @@ Partial Module TesterCommonFunctions
 											 & " Expected<" & DecodeByBitValues.ValueDescriptions.Length.ToString
 											ValueTemp._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
 										End If
-									ElseIf Val(ValueTemp.Actual) > DecodeByBitValues.ValueDescriptions.Length - 1 Then
+									ElseIf Val(ValueTemp.Actual) < 0 OrElse Val(ValueTemp.Actual) > DecodeByBitValues.ValueDescriptions.Length - 1 Then
 										' The index is the value after scaling, so Factor and
 										' Offset change which entry is picked. A value past
 										' the last entry becomes a decode error.
@@ -597,7 +598,7 @@ Partial Module TesterCommonFunctions
 									  & " Expected<" & DecodeByBitValues.ValueDescriptions.Length.ToString
 									ValueTemp._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
 								End If
-							ElseIf Val(ValueTemp.Actual) > DecodeByBitValues.ValueDescriptions.Length - 1 Then
+							ElseIf Val(ValueTemp.Actual) < 0 OrElse Val(ValueTemp.Actual) > DecodeByBitValues.ValueDescriptions.Length - 1 Then
 								ValueTemp.Actual = "Error: StateIdx exceeds ArrayLength: Read: " & ValueTemp.Actual _
 								 & " Expected<" & DecodeByBitValues.ValueDescriptions.Length.ToString
 								ValueTemp._Error.Text = "DecodeByBit:Motorola: StateIdx exceeds ArrayLength: Read: " _
@@ -658,10 +659,11 @@ Partial Module TesterCommonFunctions
 
 				tmpMultiplexValue = 0
 				MultiplexMask = 1
+				tmpMultiplexByteIdx = DecodeByBitValues.MultiplexStart
 
 				For TmpIdx = 0 To DecodeByBitValues.MultiplexLength - 1
 
-					If (DecodeByBitValues.DataBytes(DecodeByBitValues.MultiplexStart) And BitMask) = BitMask Then _
+					If (DecodeByBitValues.DataBytes(tmpMultiplexByteIdx) And BitMask) = BitMask Then _
 					tmpMultiplexValue += MultiplexMask
 
 					If MultiplexMask < UInt64.MaxValue / 2 Then
@@ -669,8 +671,8 @@ Partial Module TesterCommonFunctions
 						BitMask *= 2
 						If BitMask > 128 Then
 							BitMask = 1
-							DecodeParameters.ByteIdx += 1
-							If DecodeParameters.ByteIdx > 7 Then
+							tmpMultiplexByteIdx += 1
+							If tmpMultiplexByteIdx >= DecodeByBitValues.DataBytes.Length AndAlso TmpIdx < DecodeByBitValues.MultiplexLength - 1 Then
 								d = True
 								Exit For
 							End If
@@ -679,8 +681,8 @@ Partial Module TesterCommonFunctions
 						BitMask *= 2
 						If BitMask > 128 Then
 							BitMask = 1
-							DecodeParameters.ByteIdx += 1
-							If DecodeParameters.ByteIdx > 7 Then
+							tmpMultiplexByteIdx += 1
+							If tmpMultiplexByteIdx >= DecodeByBitValues.DataBytes.Length AndAlso TmpIdx < DecodeByBitValues.MultiplexLength - 1 Then
 								d = True
 							End If
 						End If
@@ -741,7 +743,7 @@ Partial Module TesterCommonFunctions
 						If BitMask > 128 Then
 							BitMask = 1
 							DecodeParameters.ByteIdx += 1
-							If DecodeParameters.ByteIdx > 7 Then
+							If DecodeParameters.ByteIdx >= DecodeByBitValues.DataBytes.Length AndAlso TmpIdx < DecodeByBitValues.MultiplexLength - 1 Then
 								d = True
 								Exit For
 							End If
@@ -751,7 +753,7 @@ Partial Module TesterCommonFunctions
 						If BitMask > 128 Then
 							BitMask = 1
 							DecodeParameters.ByteIdx += 1
-							If DecodeParameters.ByteIdx > 7 Then
+							If DecodeParameters.ByteIdx >= DecodeByBitValues.DataBytes.Length AndAlso TmpIdx < DecodeByBitValues.MultiplexLength - 1 Then
 								d = True
 							End If
 						End If
@@ -789,8 +791,8 @@ Partial Module TesterCommonFunctions
 
 							For TmpIdx = 0 To DecodeByBitValues.Length - 1
 
-								' Same eight-byte bound as in the Motorola multiplexed path.
-								If DecodeParameters.ByteIdx < 0 OrElse DecodeParameters.ByteIdx > 7 Then
+								' Bounded by the frame length, DataBytes.Length.
+								If DecodeParameters.ByteIdx < 0 OrElse DecodeParameters.ByteIdx >= DecodeByBitValues.DataBytes.Length Then
 									d = True
 									Exit For
 								End If
@@ -898,7 +900,7 @@ Partial Module TesterCommonFunctions
 											 & " Expected<" & DecodeByBitValues.ValueDescriptions.Length.ToString
 											ValueTemp._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
 										End If
-									ElseIf Val(ValueTemp.Actual) > DecodeByBitValues.ValueDescriptions.Length - 1 Then
+									ElseIf Val(ValueTemp.Actual) < 0 OrElse Val(ValueTemp.Actual) > DecodeByBitValues.ValueDescriptions.Length - 1 Then
 										ValueTemp.Actual = "Error: StateIdx exceeds ArrayLength: Read: " & ValueTemp.Actual _
 										 & " Expected<" & DecodeByBitValues.ValueDescriptions.Length.ToString
 										ValueTemp._Error.Text = "DecodeByBit:Motorola.Multiplex.Stage2: StateIdx exceeds ArrayLength: Read: " _
@@ -1215,7 +1217,7 @@ Partial Module TesterCommonFunctions
 										 & " Expected<" & DecodeByBitValues.ValueDescriptions.Length.ToString
 										ValueTemp._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
 									End If
-								ElseIf Val(ValueTemp.Actual) > DecodeByBitValues.ValueDescriptions.Length - 1 Then
+								ElseIf Val(ValueTemp.Actual) < 0 OrElse Val(ValueTemp.Actual) > DecodeByBitValues.ValueDescriptions.Length - 1 Then
 									ValueTemp.Actual = "Error: StateIdx exceeds ArrayLength: Read: " & ValueTemp.Actual _
 									 & " Expected<" & DecodeByBitValues.ValueDescriptions.Length.ToString
 									ValueTemp._Error.Text = "DecodeByBit:Intel: StateIdx exceeds ArrayLength: Read: " _
