@@ -114,7 +114,7 @@ Partial Module TesterCommonFunctions
             ' throws here.
             If ColorNames(Idx).ToUpper = ColorName.Trim.ToUpper Then
                 'convert the Color name to a Color (Color.Red to System.Drawing.Color.Red)
-                _KnownColor = Drawing.Color.FromName(ColorName)
+                _KnownColor = Drawing.Color.FromName(ColorName.Trim)
 
                 'Return the KnownColor name that matches
                 _KnownColorName = ColorNames(Idx)
@@ -535,7 +535,7 @@ Partial Module TesterCommonFunctions
                         For idx2 As Integer = 0 To SubInputArray.Length - 1
                             SubInputArray(idx2) = SubInputArray(idx2).Trim
                             ' Only output if it's part of the ASCII table (not including a Mix of ASCII characters
-                            If Val("&H" & SubInputArray(idx2)) > &H20I AndAlso Val("&H" & SubInputArray(idx2)) <= &H7FI Then
+                            If Val("&H" & SubInputArray(idx2)) >= &H20I AndAlso Val("&H" & SubInputArray(idx2)) <= &H7FI Then
                                 ReturnValue &= Chr(CByte(Val("&H" & SubInputArray(idx2))))
                                 NoOfBytesFound += 1
                                 NonPrintableCharFlag = 0
@@ -559,7 +559,7 @@ Partial Module TesterCommonFunctions
                         Next
 
 
-                    ElseIf Val("&H" & InputArray(idx)) > &H20I AndAlso Val("&H" & InputArray(idx)) <= &H7FI Then
+                    ElseIf Val("&H" & InputArray(idx)) >= &H20I AndAlso Val("&H" & InputArray(idx)) <= &H7FI Then
                         ReturnValue &= Chr(CByte(Val("&H" & InputArray(idx))))
                         NoOfBytesFound += 1
                         NonPrintableCharFlag = 0
@@ -842,7 +842,7 @@ Partial Module TesterCommonFunctions
             If FileName.Length > 0 Then
                 'searches through the filename and checks if there is any invalid file characters
                 For Idx As Integer = 0 To FileName.Length - 1
-                    If InvalidChars.IndexOf(FileName.Substring(Idx, 1)) > 0 Then
+                    If InvalidChars.IndexOf(FileName.Substring(Idx, 1)) >= 0 Then
                         'if any invalid file character present, returnval is set to true and the loop is exited
                         ReturnVal = True
                         Exit For
@@ -886,7 +886,7 @@ Partial Module TesterCommonFunctions
             If Directory.Length > 0 Then
                 'searches through the directory of the path and checks if there is any invalid characters
                 For Idx As Integer = 0 To Directory.Length - 1
-                    If InvalidChars.IndexOf(Directory.Substring(Idx, 1)) > 0 Then
+                    If InvalidChars.IndexOf(Directory.Substring(Idx, 1)) >= 0 Then
                         'if any invalid file character present, returnval is set to true and the loop is exited
                         ReturnVal = True
                         Exit For
