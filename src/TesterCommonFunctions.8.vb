@@ -265,9 +265,11 @@ DO_AGAIN:
                 ' scaling such as "0.1" in the mask. The four-byte test comes first because "VV
                 ' VV" also matches inside it. Example: "01 [VV {0-100}0.1] 02" becomes "01 [WW]
                 ' 02" and finally "01 VV 02".
-                COMResponsePattern = COMResponsePattern.Replace(COMResponsePattern.Substring(COMResponsePattern.IndexOf("V"c), COMResponsePattern.IndexOf("]"c, COMResponsePattern.IndexOf("V"c)) - COMResponsePattern.IndexOf("V"c)), "WW WW WW WW")
+                Dim V4Start As Integer = Regex.Match(COMResponsePattern, "VV VV VV VV").Index
+                COMResponsePattern = COMResponsePattern.Replace(COMResponsePattern.Substring(V4Start, COMResponsePattern.IndexOf("]"c, V4Start) - V4Start), "WW WW WW WW")
             ElseIf Regex.IsMatch(COMResponsePattern, "VV VV") = True Then
-                COMResponsePattern = COMResponsePattern.Replace(COMResponsePattern.Substring(COMResponsePattern.IndexOf("V"c), COMResponsePattern.IndexOf("]"c, COMResponsePattern.IndexOf("V"c)) - COMResponsePattern.IndexOf("V"c)), "WW WW")
+                Dim VStart As Integer = Regex.Match(COMResponsePattern, "VV VV").Index
+                COMResponsePattern = COMResponsePattern.Replace(COMResponsePattern.Substring(VStart, COMResponsePattern.IndexOf("]"c, VStart) - VStart), "WW WW")
             ElseIf Regex.IsMatch(COMResponsePattern, "VV") = True Then
                 COMResponsePattern = COMResponsePattern.Replace(COMResponsePattern.Substring(COMResponsePattern.IndexOf("V"c), COMResponsePattern.IndexOf("]"c, COMResponsePattern.IndexOf("V"c)) - COMResponsePattern.IndexOf("V"c)), "WW")
             Else
@@ -565,19 +567,19 @@ DO_AGAIN:
                             Optional ByVal SecondSelectionBackColor As Color = Nothing)
             TextEditor.tbTextEditor.Select(FirstPos, FirstNoOfChars)
             TextEditor.tbTextEditor.SelectionColor = FirstTextColor
-            If Not IsNothing(FirstSelectionBackColor) Then _
+            If Not FirstSelectionBackColor.IsEmpty Then _
                                 TextEditor.tbTextEditor.SelectionBackColor = FirstSelectionBackColor
 
             ' The second selection is applied only when SecondPos is above 0, so it cannot start
             ' at the first character.
-            If SecondPos > 0 AndAlso SecondNoOfChars > 0 AndAlso Not IsNothing(SecondTextColor) Then
+            If SecondPos > 0 AndAlso SecondNoOfChars > 0 AndAlso Not SecondTextColor.IsEmpty Then
                 TextEditor.tbTextEditor.Select(SecondPos, SecondNoOfChars)
                 TextEditor.tbTextEditor.SelectionColor = SecondTextColor
-                If Not IsNothing(SecondSelectionBackColor) Then _
+                If Not SecondSelectionBackColor.IsEmpty Then _
                                     TextEditor.tbTextEditor.SelectionBackColor = SecondSelectionBackColor
             End If
 
-            If Not IsNothing(BackColor) Then _
+            If Not BackColor.IsEmpty Then _
                                 TextEditor.tbTextEditor.BackColor = BackColor
         End Sub
 
@@ -639,11 +641,7 @@ DO_AGAIN:
         Public Function EditInTextEditor(ByVal EditText As String, ByVal TitleText As String, ByVal TextReadOnly As Boolean,
                                 ByVal Optional MaxLength As Integer = 0, ByVal Optional UsePipe As Boolean = True, ByVal Optional HexValuesOnly As Boolean = False) As String
             Dim NewText As String = EditText
-            If UsePipe = True Then
-                NewText = EditText.Replace("|", vbCrLf)
-                NewText = EditText.Replace(",", ";")
-            End If
-            TextEditor.HexValuesOnly = True
+            TextEditor.HexValuesOnly = HexValuesOnly
             TextEditor.MaxLength = MaxLength
             TextEditor.tbTextEditor.ScrollBars = RichTextBoxScrollBars.ForcedBoth
 
@@ -662,8 +660,7 @@ DO_AGAIN:
             End If
             TextEditor.tbTextEditor.Text = EditText.Replace("|", vbCrLf)
             Dim DR1 As DialogResult = TextEditor.ShowDialog()
-            ' When the editor is read-only or not confirmed with OK, the text prepared before the
-            ' dialog is returned.
+            ' When the editor is read-only or not confirmed with OK, the text is returned unchanged.
             If TextReadOnly = False AndAlso DR1 = System.Windows.Forms.DialogResult.OK Then
                 If UsePipe = True Then
                     ' RichTextBox text usually holds bare LF. CRLF pairs are converted first so
