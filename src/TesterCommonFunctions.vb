@@ -118,9 +118,10 @@ Partial Module TesterCommonFunctions
             'DES decryption transform on incoming bytes.
             Dim cryptostreamDecr = New System.Security.Cryptography.CryptoStream(fsread, desdecrypt, System.Security.Cryptography.CryptoStreamMode.Read)
             'Write the decrypted contents to the output file.
-            Dim writer As New StreamWriter(sOutputFilename)
+            Dim writer As StreamWriter = Nothing
 
             Try
+                writer = New StreamWriter(sOutputFilename)
                 Try
                     writer.Write(New StreamReader(cryptostreamDecr).ReadToEnd)
                     writer.Flush()
@@ -128,7 +129,7 @@ Partial Module TesterCommonFunctions
                 Catch ex As Exception
                 End Try
             Finally
-                writer.Close()
+                If writer IsNot Nothing Then writer.Close()
                 fsread.Close()
             End Try
 
@@ -497,7 +498,7 @@ Partial Module TesterCommonFunctions
                 If HexString.Length > 2 AndAlso Not HexString.Contains(" ") Then
                     Dim TempHexString As String = ""
                     For i As Integer = 0 To HexString.Length - 1 Step 2
-                        TempHexString &= HexString.Substring(i, 2) & " "
+                        TempHexString &= HexString.Substring(i, Min(2, HexString.Length - i)) & " "
                     Next
                     HexString = TempHexString.Substring(0, TempHexString.Length - 1)
                 End If
@@ -526,7 +527,7 @@ Partial Module TesterCommonFunctions
                 If HexString.Length > 2 AndAlso Not HexString.Contains(" ") Then
                     Dim TempHexString As String = ""
                     For i As Integer = 0 To HexString.Length - 1 Step 2
-                        TempHexString &= HexString.Substring(i, 2) & " "
+                        TempHexString &= HexString.Substring(i, Min(2, HexString.Length - i)) & " "
                     Next
                     HexString = TempHexString.Substring(0, TempHexString.Length - 1)
                 End If
