@@ -125,7 +125,7 @@ Partial Public Class ClassGARVIDEX
                                 ' always taken from the received data, so those five characters
                                 ' never cause a mismatch. FixedData must then be at least five
                                 ' characters long, or Substring throws.
-                                If FixedData.IndexOf("X"c, Index2) <> -1 Then
+                                If FixedData.IndexOf("X"c, Index2) <> -1 AndAlso FixedData.Length >= 5 Then
                                     FixedData = CANMsgCommandsArray(DUTIdx, CANMsgCommandsArrayIdx).Msg.Rcv.Data.Actual.Substring(0, 5) & FixedData.Substring(5, FixedData.Length - 5)
                                 End If
                                 Do
@@ -318,7 +318,7 @@ Partial Public Class ClassGARVIDEX
                                 Extra_CANCommandsArray(DUTIdx, Extra_CANCommandsArrayIdx).Commands.Sent = False
                                 FixedData = Extra_CANCommandsArray(DUTIdx, Extra_CANCommandsArrayIdx).Commands.Rcv.FixedData.ToUpper
                                 Index2 = 0
-                                If FixedData.IndexOf("X"c, Index2) <> -1 Then
+                                If FixedData.IndexOf("X"c, Index2) <> -1 AndAlso FixedData.Length >= 5 Then
                                     ' As in the main path, any X causes the first five characters
                                     ' to come from the received data. FixedData must then have at
                                     ' least five characters.
