@@ -101,11 +101,36 @@ Public Class ApplicationLogTests
     End Sub
 
     <Fact>
+    Public Sub ALogLongerThanTheGridKeepsEveryEntryInOrder()
+        Dim Messages = Function(Subroutine As String) P.Ui(Function()
+                                                                Dim Sheet = Log.ApplicationLogSpread.Sheets(0)
+                                                                Return Enumerable.Range(0, Sheet.RowCount).Where(Function(r) Sheet.GetText(r, 2) = Subroutine).Select(Function(r) Sheet.GetText(r, 3)).ToList()
+                                                            End Function)
+        Dim Count = P.Ui(Function() Log.ApplicationLogSpread.Sheets(0).RowCount) + 3
+        For i = 0 To Count - 1
+            TestForm.TestInfo.LogApplicationError.AddErrorEntry("Grow", -9015, "{0}", "g" & i)
+        Next
+        Assert.Equal(Enumerable.Range(0, Count).Select(Function(i) "g" & i), Messages("Grow"))
+
+        Count = P.Ui(Function() Log.ApplicationLogSpread.Sheets(0).RowCount) + 5
+        File.WriteAllLines("LongAppLog.csv", {"Time,Error Code,Subroutine,Message"}.Concat(Enumerable.Range(0, Count).Select(Function(i) "2026-01-02 03:04:05,-2001,Long,l" & i)))
+        OpenInViewer(Path.GetFullPath("LongAppLog.csv"))
+        Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() Log.AppLogFilenameLoaded.Text).Contains("LongAppLog")))
+        Dim Saved = Messages("Long")
+        P.Ui(Sub() Log.mnuClose.PerformClick())
+        Assert.Equal(Enumerable.Range(0, Count).Select(Function(i) "l" & i), Saved)
+    End Sub
+
+    <Fact>
     Public Sub ACellOpensInTheTextEditorWithItsLineBreaks()
-        P.UiBegin(Sub() Log.EditCellInTextEditor("line one|line two", "Message", True))
+        Dim Result As String = Nothing
+        P.UiBegin(Sub() Result = Log.EditCellInTextEditor("line one, a|line two", "Message", True))
         Dim Editor = P.WaitForWindow("View - Message")
         Assert.IsType(Of TextEditor)(Editor)
-        Assert.Equal({"line one", "line two"}, P.Ui(Function() CType(Editor, TextEditor).tbTextEditor.Lines))
+        Assert.Equal({"line one, a", "line two"}, P.Ui(Function() CType(Editor, TextEditor).tbTextEditor.Lines))
         P.CloseWindow(Editor, DialogResult.Cancel)
+        ' Viewing gives the cell back unchanged.
+        Assert.True(ProgramFixture.WaitFor(Function() Result IsNot Nothing))
+        Assert.Equal("line one, a|line two", Result)
     End Sub
 End Class

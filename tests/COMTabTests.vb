@@ -135,6 +135,14 @@ Public Class COMTabTests
                  GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(C.tbSendID, {New KeyEventArgs(Keys.F)})
              End Sub)
         Assert.Equal(TesterParameters.TextError, P.Ui(Function() C.tbSendID.BackColor))
+        ' Releasing Ctrl after a copy or paste leaves both IDs as they are.
+        P.Ui(Sub()
+                 C.tbSendID.Text = "0x140"
+                 C.tbRcvID.Text = "0x148"
+                 GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(C.tbSendID, {New KeyEventArgs(Keys.ControlKey)})
+                 GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(C.tbRcvID, {New KeyEventArgs(Keys.ControlKey)})
+             End Sub)
+        Assert.Equal("0x140|0x148", P.Ui(Function() C.tbSendID.Text & "|" & C.tbRcvID.Text))
     End Sub
 
     <Fact>
@@ -294,6 +302,12 @@ Public Class COMTabTests
             Assert.Contains("10 0B 62 F1 90 41 42 43 44 45 46 47 48", Send("CAN0", "0x7E0", "10 0B 22 F1 90 41 42 43 44 45 46 47 48", "0x7E8", "48"))
             DeviceGot("07 00 05 07 E0 30 00 0A")
             P.Ui(Sub() C.cbRcvExpectMF.Checked = False)
+
+            ' A multi-frame request whose flow control never comes is logged; the device stays connected.
+            Send("CAN0", "0x7E0", "10 0B 22 F1 90 41 42 43 44 45 46 47 48", "0x7E9")
+            Dim Log = P.Ui(Function() CType(P.Form.tpApplicationLog.Controls(0), ApplicationLogControl).ApplicationLogSpread.Sheets(0))
+            Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() Enumerable.Range(0, Log.RowCount).Any(Function(r) Log.GetText(r, 3).Contains("No flow control received for expected id 0x7E9"))), 5))
+            Assert.True(ClassGARVIDEX.Configuration.GARVIDEX(0, 0).DeviceStatusFlg AndAlso ClassGARVIDEX.Configuration.GARVIDEX(0, 0).InitializedFlg)
 
             ' Device ISO15765 mode: one 12 HH LL request, the setting saved, its warning text shown.
             P.Ui(Sub() C.cbAVTISO15765.Checked = True)

@@ -140,6 +140,25 @@ Public Class GARVIDEXTabTests
         Assert.True(P.Ui(Function() P.Form.Visible))
     End Sub
 
+    ' J4: with no port in use the tab is still built, with an empty port list.
+    <Fact>
+    Public Sub J4_NoPortInUseLeavesThePortListEmpty()
+        Dim Device = ClassGARVIDEX.Configuration.GARVIDEX(0, 0)
+        Dim Used = Device.CAN.Select(Function(x) x.Use).Concat(Device.LIN.Select(Function(x) x.Use)).ToArray()
+        Try
+            For i = 0 To Device.CAN.Length - 1 : ClassGARVIDEX.Configuration.GARVIDEX(0, 0).CAN(i).Use = False : Next
+            For i = 0 To Device.LIN.Length - 1 : ClassGARVIDEX.Configuration.GARVIDEX(0, 0).LIN(i).Use = False : Next
+            Assert.Equal(0, P.Ui(Function()
+                                     Using Tab As New GARVIDEXControl(TestForm.PIF.GARVIDEX.GARVIDEXClass)
+                                         Return Tab.cbGARVIDEXPortName.Items.Count
+                                     End Using
+                                 End Function))
+        Finally
+            For i = 0 To Device.CAN.Length - 1 : ClassGARVIDEX.Configuration.GARVIDEX(0, 0).CAN(i).Use = Used(i) : Next
+            For i = 0 To Device.LIN.Length - 1 : ClassGARVIDEX.Configuration.GARVIDEX(0, 0).LIN(i).Use = Used(Device.CAN.Length + i) : Next
+        End Try
+    End Sub
+
     ' J5 and J6: the port set in the IPPort dialog is saved, shown, and the one connected to; where
     ' no device listens there is an error box and a -30xx row in the application log.
     <Fact>
@@ -207,6 +226,7 @@ Public Class GARVIDEXTabTests
                      Leave(G.tbLINBRUser)
                  End Sub)
             Assert.EndsWith(";00 60", Ini("LINBaudRate_GARVIDEX4232"))
+            Assert.Equal("10416.667", P.Ui(Function() G.GetKLineBaudRateFromCMD(G.GetSelectedKLineBaudRateCMDFromSelection("10400"))))
             M = Mark()
             P.Ui(Sub() G.btnPortUpdate.PerformClick())
             Assert.True(P.DeviceGot(M, "RX 54 50 0A 00 60"))

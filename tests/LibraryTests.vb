@@ -70,6 +70,12 @@ Public Class LibraryTests
         Assert.Equal("10", EvaluateEquation("(BITAND([X0],0x0F) + 5)", {"37"}))
         Assert.Equal("48", EvaluateEquation("BITLSHIFT(3,4)", Nothing))
         Assert.Equal("3", EvaluateEquation("(ROUND(PI,0))", Nothing))
+        Assert.Equal("6", EvaluateEquation("(ROUND(PI()*2,0))", Nothing))
+        Assert.Equal("4", EvaluateEquation("BITAND(6,3)+MAX(1,2)", Nothing))
+        Assert.Equal("8", EvaluateEquation("(IF(ISERROR([X0]),0,[X0])*2)", {"4"}))
+        Dim HourCall = Task.Run(Function() EquationConvertHexNumbers("(1&HOUR(NOW()))"))
+        Assert.True(HourCall.Wait(5000))
+        Assert.Equal("(1&HOUR(NOW()))", HourCall.Result)
         Assert.StartsWith("Error", EvaluateEquation("([X0] + [X1])", {"1"}))
         Assert.Equal("[X0]", EvaluateEquation("[X0]", {"7"}))
     End Sub
@@ -96,6 +102,10 @@ Public Class LibraryTests
         Assert.Equal("2748", BitDec("AB C0", 12, 12, "Motorola"))
         Assert.Equal("C0 AB 00 00", BitEnc("2748", 4, 12, "Intel"))
         Assert.Equal("2748", BitDec("C0 AB", 4, 12, "Intel"))
+        ' The reversed-order types read fields shorter than their width as the low bytes.
+        Assert.Equal("171", Dec(EncodeAndDecodeTypes.UINT32RevOrder, "AB", 1))
+        Assert.Equal("4660", Dec(EncodeAndDecodeTypes.UINT32RevOrder, "12 34", 2, "Motorola", 1))
+        Assert.Equal("4660", Dec(EncodeAndDecodeTypes.UINT64DRevOrder, "34 12", 2))
     End Sub
 
     ' Rules under J23: signed values by byte and by bit, and scaling with offset.
@@ -109,6 +119,7 @@ Public Class LibraryTests
         Assert.Equal("25", Dec(EncodeAndDecodeTypes.UINT8, "82", 1, Factor:=0.5, Offset:=-40))
         Assert.Equal("64 00 00 00 00 00 00 00", Enc(EncodeAndDecodeTypes.UINT8, "250", 1, Min:=0, Max:=100))
         Assert.Equal("05 00 00 00", BitEnc("5", 0, 8, "Intel", Min:=0, Max:=0))
+        Assert.Equal("02 00 00 00", BitEnc("0x02", 0, 8, "Intel", Min:=0, Max:=3))
     End Sub
 
     ' Rules under J23: value descriptions by name and index, and a value outside the list.
@@ -131,6 +142,7 @@ Public Class LibraryTests
         Assert.Equal("0xABCD", Dec(EncodeAndDecodeTypes.HEX, "AB CD", 2))
         Assert.Equal("AB", Dec(EncodeAndDecodeTypes.ASCII4ByteNULL, "41 42 00 43", 4))
         Assert.Equal("20240517", Dec(EncodeAndDecodeTypes.BCDyyyyMMdd, "20 24 05 17", 4))
+        Assert.Equal("010203", Dec(EncodeAndDecodeTypes.DTCbyStatusMask, "59 02 FF 01 02 03", 0, Start:=2))
         Assert.Equal("00 7D 00 00 00 00 00 00", Enc(EncodeAndDecodeTypes.UINT16, "12.5", 2, Formula:="([X0] * 10)"))
         Assert.Equal("1.234", Dec(EncodeAndDecodeTypes.UINT16, "04 D2", 2, Formula:="([X0] * 0.001)"))
         Assert.Contains("Error", Dec(EncodeAndDecodeTypes.UINT16, "04 D2", 2, Formula:="([X0] * / 2)"))
@@ -196,6 +208,7 @@ Public Class LibraryTests
         Assert.Equal(CUInt(&H1234), ConvertBCDChrToUInt32("31 32 33 34"))
         Assert.Equal({CByte(7), CByte(12), CByte(255)}, {ConvertBCDByteToHexByte(&H37), ConvertBCDByteToHexByte(&H43), ConvertBCDByteToHexByte(&H63)})
         Assert.Equal("Hi!", ConvertHexStringToASCII("48 69 21", False, 0))
+        Assert.Equal("H I", ConvertHexStringToASCII("48 20 49", False, 0))
         Assert.Equal(Int32.MaxValue, Val32("5000000000"))
         Assert.Equal(255, Val32("&HFF"))
     End Sub

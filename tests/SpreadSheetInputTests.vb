@@ -240,6 +240,18 @@ Public Class SpreadSheetInputTests
         P.Ui(Sub() Go(M, M.info.SpreadInput.EditSpread, 1, 1))
         Menu(M, Function(S) S.InsertRowWSelectionToolStripMenuItem)
         Assert.Equal("Heading1|Unknown1|;Description information is missing", P.Ui(Function() String.Join("|", Enumerable.Range(0, 3).Select(Function(c) Sheet(M).GetText(1, c)))))
+        ' Down to one row, then a row inserted at the first.
+        P.Ui(Sub()
+                 Go(M, M.info.SpreadInput.EditSpread, 0, 1)
+                 For r = 0 To Sheet(M).RowCount - 2
+                     Grid(M.info.SpreadInput.EditSpread).Rows(r).Selected = True
+                 Next
+             End Sub)
+        Menu(M, Function(S) S.DeleteRowsToolStripMenuItem)
+        Assert.Equal("1/1", Rows())
+        P.Ui(Sub() Go(M, M.info.SpreadInput.EditSpread, 0, 1))
+        Menu(M, Function(S) S.InsertRowToolStripMenuItem)
+        Assert.Equal("2/2", Rows())
         P.CloseWindow(M)
     End Sub
 
