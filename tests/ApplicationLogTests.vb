@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports System.Reflection
-''' <summary>J2 and J3: the live application log and the saved logs.</summary>
+''' <summary>The live application log and the saved logs.</summary>
 <Collection("Program")>
 Public Class ApplicationLogTests
     Private ReadOnly P As ProgramFixture

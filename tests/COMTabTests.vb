@@ -1,5 +1,5 @@
 Imports System.Reflection
-''' <summary>J14-J18: the COM tab against the device stand-in, from the network button on.</summary>
+''' <summary>The COM tab against the device stand-in, from the network button on.</summary>
 <Collection("Program")>
 Public Class COMTabTests
     Implements IClassFixture(Of COMTabTests.Connection)
@@ -83,7 +83,7 @@ Public Class COMTabTests
     End Sub
 
     <Fact>
-    Public Sub J14_PresetAndTypedCANAndLINMessagesGetTheDevicesReplyAndPresetsAreKept()
+    Public Sub PresetAndTypedCANAndLINMessagesGetTheDevicesReplyAndPresetsAreKept()
         P.Ui(Sub()
                  C.cbCOMPortName.SelectedItem = "CAN0"
                  C.cbDiagnosticCOMMsg.SelectedItem = "CAN0 11bit ID Example"
@@ -118,7 +118,7 @@ Public Class COMTabTests
     End Sub
 
     <Fact>
-    Public Sub J14_BadIdTooManyBytesAndOddDigitsAreMarkedAndNotSent()
+    Public Sub BadIdTooManyBytesAndOddDigitsAreMarkedAndNotSent()
         Send("CAN0", "0x7ZZ", "02 10 03", "0x7E8")
         Assert.Equal(TesterParameters.TextError, P.Ui(Function() C.tbSendID.BackColor))
         Send("CAN0", "0x7E0", "02 10 0", "0x7E8")
@@ -146,7 +146,7 @@ Public Class COMTabTests
     End Sub
 
     <Fact>
-    Public Sub J15_TrafficDisplayShowsTheRowsOfTheCheckedPortsOnly()
+    Public Sub TrafficDisplayShowsTheRowsOfTheCheckedPortsOnly()
         Dim Rows = Function() P.Ui(Function() Enumerable.Range(0, C.DisplayCOMSpread.Sheets(0).RowCount).Select(Function(r) C.DisplayCOMSpread.Sheets(0).Cells(r, 4).Text & " " & C.DisplayCOMSpread.Sheets(0).Cells(r, 5).Text).ToList)
         Dim Item = Function(Name As String) P.Ui(Function() C.cmsDisplayCOMMenu.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = Name))
         P.Ui(Sub()
@@ -173,7 +173,7 @@ Public Class COMTabTests
     End Sub
 
     <Fact>
-    Public Sub J16_TrafficIsLoggedToTheChosenFolderUntilUnchecked()
+    Public Sub TrafficIsLoggedToTheChosenFolderUntilUnchecked()
         Dim Folder = Path.Combine(Path.GetTempPath(), "SoldaBexCOMLog" & Guid.NewGuid.ToString("N"))
         Dim Saved = COMAVTControl.Configuration
         Directory.CreateDirectory(Folder)
@@ -199,7 +199,7 @@ Public Class COMTabTests
     End Sub
 
     <Fact>
-    Public Sub J16_TheDriveRootCancelAndLowDriveSpaceLogNothing()
+    Public Sub TheDriveRootCancelAndLowDriveSpaceLogNothing()
         Dim Saved = COMAVTControl.Configuration
         SaveInLogDialog(OpenLogDialog(), "/j16root.csv")
         CloseBox("Invalid Folder!")
@@ -222,7 +222,7 @@ Public Class COMTabTests
     End Sub
 
     <Fact>
-    Public Sub J17_TheReplyIsDecodedToFloatAndAscii()
+    Public Sub TheReplyIsDecodedToFloatAndAscii()
         Dim ToFloat = Function(Offset As String, Reverse As Boolean) P.Ui(Function()
                                                                              C.tbByteOffset.Text = Offset
                                                                              C.cbFloatReverseByteOrder.Checked = Reverse
@@ -255,10 +255,10 @@ Public Class COMTabTests
         End Try
     End Sub
 
-    ' J20: Ctrl+click on the send box opens the text editor, which takes hex up to the port's frame
+    ' Ctrl+click on the send box opens the text editor, which takes hex up to the port's frame
     ' (8 bytes for LIN); OK returns the text, Cancel keeps the old one.
     <Fact>
-    Public Sub J20_CtrlClickEditsTheMessageInTheTextEditor()
+    Public Sub CtrlClickEditsTheMessageInTheTextEditor()
         P.Ui(Sub()
                  C.cbCOMPortName.SelectedItem = "LIN0"
                  C.tbSendMessage.Text = "11 22 33"
@@ -278,7 +278,7 @@ Public Class COMTabTests
     End Sub
 
     <Fact>
-    Public Sub J18_ObjectNumberMultiFrameISO15765AndCANFDChangeTheFramesSent()
+    Public Sub ObjectNumberMultiFrameISO15765AndCANFDChangeTheFramesSent()
         Dim Ini = Function()
                       Try
                           Return File.ReadAllText("GARVIDEXConfiguration.ini")

@@ -1,5 +1,5 @@
 Imports FarPoint.Win.Spread
-''' <summary>J4-J13: the GARVIDEX tab and the device configuration, against the device stand-in.</summary>
+''' <summary>The GARVIDEX tab and the device configuration, against the device stand-in.</summary>
 <Collection("Program")>
 Public Class GARVIDEXTabTests
     Private ReadOnly P As ProgramFixture
@@ -88,9 +88,9 @@ Public Class GARVIDEXTabTests
     End Sub
 #End Region
 
-    ' J4: what is saved is read back under the same keys at the next load.
+    ' What is saved is read back under the same keys at the next load.
     <Fact>
-    Public Sub J4_SavedSettingsAreReadBackAtTheNextLoad()
+    Public Sub SavedSettingsAreReadBackAtTheNextLoad()
         Dim C = ClassGARVIDEX.Configuration
         Dim Keep = {C.CMD.Reset.CommandString, C.CAN_CMD.CAN1PhysicalLayerSWC.CommandString, C.LIN_CMD.BAUD_2400_GARVIDEX423.CommandString, C.KLINE_CMD.Mode.CommandString, C.GARVIDEX(0, 0).KLINE.PortName}
         Try
@@ -115,10 +115,10 @@ Public Class GARVIDEXTabTests
         End Try
     End Sub
 
-    ' J4: a malformed file is listed in GARVIDEXConfiguration_<guid>.~sv, shown through NotePad.exe and
+    ' A malformed file is listed in GARVIDEXConfiguration_<guid>.~sv, shown through NotePad.exe and
     ' a message box, and the program goes on.
     <Fact>
-    Public Sub J4_MalformedConfigurationShowsItsErrorAndTheProgramGoesOn()
+    Public Sub MalformedConfigurationShowsItsErrorAndTheProgramGoesOn()
         Dim IniFile = Path.Combine(Folder, "GARVIDEXConfiguration.ini")
         Dim Good = File.ReadAllText(IniFile)
         Dim Before = Directory.GetFiles(Folder, "GARVIDEXConfiguration_*.~sv")
@@ -140,9 +140,9 @@ Public Class GARVIDEXTabTests
         Assert.True(P.Ui(Function() P.Form.Visible))
     End Sub
 
-    ' J4: with no port in use the tab is still built, with an empty port list.
+    ' With no port in use the tab is still built, with an empty port list.
     <Fact>
-    Public Sub J4_NoPortInUseLeavesThePortListEmpty()
+    Public Sub NoPortInUseLeavesThePortListEmpty()
         Dim Device = ClassGARVIDEX.Configuration.GARVIDEX(0, 0)
         Dim Used = Device.CAN.Select(Function(x) x.Use).Concat(Device.LIN.Select(Function(x) x.Use)).ToArray()
         Try
@@ -159,10 +159,10 @@ Public Class GARVIDEXTabTests
         End Try
     End Sub
 
-    ' J5 and J6: the port set in the IPPort dialog is saved, shown, and the one connected to; where
+    ' The port set in the IPPort dialog is saved, shown, and the one connected to; where
     ' no device listens there is an error box and a -30xx row in the application log.
     <Fact>
-    Public Sub J5_J6_PortFromTheDialogIsConnectedToAndNoListenerGivesAnError()
+    Public Sub PortFromTheDialogIsConnectedToAndNoListenerGivesAnError()
         P.Disconnect()
         Try
             SetPort("10004")
@@ -181,10 +181,10 @@ Public Class GARVIDEXTabTests
         Assert.Contains("disconnected", P.DeviceOutput())
     End Sub
 
-    ' J7: the Initialize button sends the model's initialization; the altered warning clears and
+    ' The Initialize button sends the model's initialization; the altered warning clears and
     ' the COM tab lists the ports as enabled.
     <Fact>
-    Public Sub J7_InitializeReachesTheDeviceAndEnablesTheCOMPorts()
+    Public Sub InitializeReachesTheDeviceAndEnablesTheCOMPorts()
         Connect()
         Try
             ClassGARVIDEX.Configuration.GARVIDEX(0, 0).Altered = True
@@ -200,9 +200,9 @@ Public Class GARVIDEXTabTests
         End Try
     End Sub
 
-    ' J8: port settings are saved and Port Update sends them; the SW mode is shown again.
+    ' Port settings are saved and Port Update sends them; the SW mode is shown again.
     <Fact>
-    Public Sub J8_PortSettingsAreSavedAndSentByUpdate()
+    Public Sub PortSettingsAreSavedAndSentByUpdate()
         Connect()
         Try
             SelectPort("CAN1")
@@ -250,9 +250,9 @@ Public Class GARVIDEXTabTests
         Assert.True(ProgramFixture.WaitFor(Function() Ini("LINEnabled2") = "True" AndAlso Ini("CANPortType1") = "HS"))
     End Sub
 
-    ' J9: the relay command reaches the device and the state is saved.
+    ' The relay command reaches the device and the state is saved.
     <Fact>
-    Public Sub J9_RelayOnAndOffReachTheDevice()
+    Public Sub RelayOnAndOffReachTheDevice()
         Connect()
         Try
             Dim M = Mark()
@@ -267,11 +267,11 @@ Public Class GARVIDEXTabTests
         End Try
     End Sub
 
-    ' J10: typed hex and a preset reach the device, the grid shows the sent and received rows, an
+    ' Typed hex and a preset reach the device, the grid shows the sent and received rows, an
     ' odd digit count shows the error colour; Add/Remove change the presets; the time between
     ' commands is saved.
     <Fact>
-    Public Sub J10_RawCommandsReachTheDeviceAndShowInTheGrid()
+    Public Sub RawCommandsReachTheDeviceAndShowInTheGrid()
         Connect()
         Try
             Dim Sheet = G.DisplayCOMSpread.Sheets(0)
@@ -322,10 +322,10 @@ Public Class GARVIDEXTabTests
         End Try
     End Sub
 
-    ' J11: Send queues every command of a .dwn file to the device; a bad line is listed through
+    ' Send queues every command of a .dwn file to the device; a bad line is listed through
     ' NotePad.exe and the box shows the warning colour.
     <Fact>
-    Public Sub J11_DownloadFileIsSentAndABadLineIsListed()
+    Public Sub DownloadFileIsSentAndABadLineIsListed()
         Dim Good = Path.Combine(Folder, "AVTdwnFiles", "TestGood.dwn")
         Dim Bad = Path.Combine(Folder, "AVTdwnFiles", "TestBad.dwn")
         File.WriteAllText(Good, ";Reset" & vbLf & "F1 A5" & vbLf & ";Model" & vbLf & "B1 03" & vbLf & ";MAC" & vbLf & "B1 04" & vbLf)
@@ -359,10 +359,10 @@ Public Class GARVIDEXTabTests
         End Try
     End Sub
 
-    ' J12: the sent commands are logged; Open Folder shows the folder through explorer.exe; Delete
+    ' The sent commands are logged; Open Folder shows the folder through explorer.exe; Delete
     ' ALL Files deletes the logs after OK, and with none shows an information box.
     <Fact>
-    Public Sub J12_CommandLogIsWrittenShownAndDeleted()
+    Public Sub CommandLogIsWrittenShownAndDeleted()
         Dim LogFolder = Path.Combine(Folder, G.Info.AVTCMDLogFileFolder)
         Assert.True(P.Ui(Function() G.cbLogGARVIDEXCommandMessages.Checked))
         Connect()
@@ -382,9 +382,9 @@ Public Class GARVIDEXTabTests
         P.Ui(Sub() P.Form.tcTestForm.SelectedTab = P.Form.tpGARVIDEX)
     End Sub
 
-    ' J13: Auto Update and IP Setup start their programs once; a second click starts no other.
+    ' Auto Update and IP Setup start their programs once; a second click starts no other.
     <Fact>
-    Public Sub J13_VendorUtilitiesStartOnce()
+    Public Sub VendorUtilitiesStartOnce()
         With TestForm.TestInfo.SystemDiagnosticsProcess
             Try
                 P.Ui(Sub()

@@ -1,5 +1,5 @@
 Imports SoldaBex.TesterCommonFunctions
-''' <summary>J22-J28: the library parts the larger tester's scripts call, as the program builds them.</summary>
+''' <summary>The library parts the larger tester's scripts call, as the program builds them.</summary>
 <Collection("Program")>
 Public Class LibraryTests
     Private ReadOnly P As ProgramFixture
@@ -54,15 +54,15 @@ Public Class LibraryTests
     End Function
 #End Region
 
-    ' J22: a formula with an [Xn] parameter, and a bad one.
+    ' A formula with an [Xn] parameter, and a bad one.
     <Fact>
-    Public Sub J22_EvaluateEquationComputesFormulasAndReportsBadOnes()
+    Public Sub EvaluateEquationComputesFormulasAndReportsBadOnes()
         Assert.Equal("1.234", EvaluateEquation("([X0] * 0.001)", {"1234"}))
         Assert.Equal("-2.5", EvaluateEquation("(([X0] - [X1]) / 2)", {"5", "10"}))
         Assert.StartsWith("Error", EvaluateEquation("(1 +* 2)", Nothing))
     End Sub
 
-    ' Rules under J22: hex literals, BIT functions computed in VB, PI, unmatched parameters, plain text.
+    ' Hex literals, BIT functions computed in VB, PI, unmatched parameters, plain text.
     <Fact>
     Public Sub EquationHexBitFunctionsAndParameterRules()
         Assert.Equal("31", EvaluateEquation("(0x10 + &HF)", Nothing))
@@ -80,9 +80,9 @@ Public Class LibraryTests
         Assert.Equal("[X0]", EvaluateEquation("[X0]", {"7"}))
     End Sub
 
-    ' J23: a value of each kind through EncodeByByte and back through DecodeByByte, and by bit.
+    ' A value of each kind through EncodeByByte and back through DecodeByByte, and by bit.
     <Fact>
-    Public Sub J23_EncodeAndDecodeSignalValues()
+    Public Sub EncodeAndDecodeSignalValues()
         Assert.Equal("12 34 00 00 00 00 00 00", Enc(EncodeAndDecodeTypes.UINT16, "4660", 2))
         Assert.Equal("4660", Dec(EncodeAndDecodeTypes.UINT16, "12 34", 2))
         Assert.Equal("41 42 43 00 00 00 00 00", Enc(EncodeAndDecodeTypes.ASCII, "ABC", 3))
@@ -93,7 +93,7 @@ Public Class LibraryTests
         Assert.Equal("120.9", BitDec("B9 04", 0, 16, "Intel", 0.1))
     End Sub
 
-    ' Rules under J23: Motorola fields run downward from Start, Intel fields upward, by byte and by bit.
+    ' Motorola fields run downward from Start, Intel fields upward, by byte and by bit.
     <Fact>
     Public Sub MotorolaAndIntelByteOrder()
         Assert.Equal("34 12 00 00 00 00 00 00", Enc(EncodeAndDecodeTypes.UINT16, "4660", 2, "Motorola", 1))
@@ -108,7 +108,7 @@ Public Class LibraryTests
         Assert.Equal("4660", Dec(EncodeAndDecodeTypes.UINT64DRevOrder, "34 12", 2))
     End Sub
 
-    ' Rules under J23: signed values by byte and by bit, and scaling with offset.
+    ' Signed values by byte and by bit, and scaling with offset.
     <Fact>
     Public Sub SignedAndScaledValues()
         Assert.Equal("-2", Dec(EncodeAndDecodeTypes.INT16, "FF FE", 2))
@@ -122,7 +122,7 @@ Public Class LibraryTests
         Assert.Equal("02 00 00 00", BitEnc("0x02", 0, 8, "Intel", Min:=0, Max:=3))
     End Sub
 
-    ' Rules under J23: value descriptions by name and index, and a value outside the list.
+    ' Value descriptions by name and index, and a value outside the list.
     <Fact>
     Public Sub ValueDescriptions()
         Dim States = {"Off", "On", "Auto"}
@@ -133,7 +133,7 @@ Public Class LibraryTests
         Assert.StartsWith("Error: StateIdx exceeds ArrayLength", BitDec("0C", 2, 2, "Intel", Desc:=States))
     End Sub
 
-    ' Rules under J23: the text types (BCD, hex, zero-ended ASCII, BCD date), formulas and the LPC checksum.
+    ' The text types (BCD, hex, zero-ended ASCII, BCD date), formulas and the LPC checksum.
     <Fact>
     Public Sub TextTypesFormulasAndChecksum()
         Assert.Equal("01 02 00 00 00 00 00 00", Enc(EncodeAndDecodeTypes.BCD, "1234", 2))
@@ -153,14 +153,14 @@ Public Class LibraryTests
         Assert.Equal("01 02 03 00 00 00 00 F9", Encoded.Trim)
     End Sub
 
-    ' Rules under J23: a multiplexed signal is decoded only when the multiplexor holds its value.
+    ' A multiplexed signal is decoded only when the multiplexor holds its value.
     <Fact>
     Public Sub MultiplexedSignal()
         Assert.Equal("127", BitDec("02 7F", 8, 8, "Intel", Multiplex:=2, MuxStart:=0, MuxLength:=8))
         Assert.Equal("unchanged", BitDec("03 7F", 8, 8, "Intel", Multiplex:=2, MuxStart:=0, MuxLength:=8))
     End Sub
 
-    ' Rules under J25: value-with-scaling fields, binary masks and several fields checked in turn.
+    ' Value-with-scaling fields, binary masks and several fields checked in turn.
     <Fact>
     Public Sub PatternLimitsScalingMasksAndFields()
         Dim Failed = "", Converted = ""
@@ -174,7 +174,7 @@ Public Class LibraryTests
         Assert.Equal("62 F1 XX", ParseToBytes("[62 F1 XX{1;2}] CS"))
     End Sub
 
-    ' Rules under J27: parameters then a forced write open the file with its header; a closed log
+    ' Parameters then a forced write open the file with its header; a closed log
     ' without ForceOpen is not written.
     <Fact>
     Public Sub LogParametersAndForcedOpen()
@@ -193,9 +193,9 @@ Public Class LibraryTests
         Assert.False(ClassFileHandlerForLogs.SetFileParameters(5, 0, T, Folder, "x", "csv"))
     End Sub
 
-    ' J24: conversions between hex text, bytes, float and BCD.
+    ' Conversions between hex text, bytes, float and BCD.
     <Fact>
-    Public Sub J24_Conversions()
+    Public Sub Conversions()
         Dim Bytes As Byte() = Nothing
         Assert.True(ConvertHexStringToBytes("0AFF10", Bytes))
         Assert.False(ConvertHexStringToBytes("0AF", Bytes))
@@ -213,9 +213,9 @@ Public Class LibraryTests
         Assert.Equal(255, Val32("&HFF"))
     End Sub
 
-    ' J25: message pattern checks, once matching and once not.
+    ' Message pattern checks, once matching and once not.
     <Fact>
-    Public Sub J25_MessagePatternChecks()
+    Public Sub MessagePatternChecks()
         Assert.True(CheckFixedBytesForMatch("10 A2 3F 00", "11 22;10 XX 3F"))
         Assert.False(CheckFixedBytesForMatch("10 A2 3E 00", "10 XX 3F"))
         Dim Failed = "", Converted = ""
@@ -225,9 +225,9 @@ Public Class LibraryTests
         Assert.False(ValidateCanMessageResponseFixBytes("[62 F1 XX]", "62 F2 33"))
     End Sub
 
-    ' J27: a per-DUT log file gets its header once, numbered names, and rolls over after MaxLineCount writes.
+    ' A per-DUT log file gets its header once, numbered names, and rolls over after MaxLineCount writes.
     <Fact>
-    Public Sub J27_LogFilesHaveSequenceNumbersAndRollOver()
+    Public Sub LogFilesHaveSequenceNumbersAndRollOver()
         Dim Folder = Path.Combine(Application.StartupPath, "LibraryLogs") & Path.DirectorySeparatorChar
         If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
         Directory.CreateDirectory(Folder)
@@ -250,9 +250,9 @@ Public Class LibraryTests
         Assert.False(ClassFileHandlerForLogs.OpenFile(0, 0, 99, Folder, "x", "csv", True, True, False, ""))
     End Sub
 
-    ' J28: the network status queries follow the power-up connection that the program's timer makes.
+    ' The network status queries follow the power-up connection that the program's timer makes.
     <Fact>
-    Public Sub J28_NetworkStatusFollowsThePowerupConnection()
+    Public Sub NetworkStatusFollowsThePowerupConnection()
         With ClassGARVIDEX.Configuration
             Assert.Equal({False, False, False}, {.CheckIfNetworkIsConnected(0), .CheckIfNetworkIsInitialized(-1), .CheckIfNetworkAttemptedPowerup(0)})
             .ConnectOnPowerupTime = 0
@@ -315,10 +315,10 @@ Public Class LibraryTests
         End With
     End Sub
 
-    ' J26: signals found by name, set, encoded into their message and sent as periodic CAN and LIN
+    ' Signals found by name, set, encoded into their message and sent as periodic CAN and LIN
     ' messages; the device gets the periodic definitions, enable and disable.
     <Fact>
-    Public Sub J26_SignalTablesSetEncodeAndRunPeriodicMessages()
+    Public Sub SignalTablesSetEncodeAndRunPeriodicMessages()
         LoadSignalTables()
         P.Connect()
         Try
@@ -353,10 +353,10 @@ Public Class LibraryTests
         End Try
     End Sub
 
-    ' J26: a command row sets and encodes its request, the request goes out as the scripts send it,
+    ' A command row sets and encodes its request, the request goes out as the scripts send it,
     ' the device's reply is decoded into the command table, and RcvCOMMessage reports it.
     <Fact>
-    Public Sub J26_CommandTableEncodesRequestAndDecodesTheReply()
+    Public Sub CommandTableEncodesRequestAndDecodesTheReply()
         With ClassGARVIDEX.ClassCOMHandler.DBConfiguration
             ReDim .CANCommandsArray(0, 1)
             ReDim .CANMsgCommandsArray(0, 0)
@@ -409,7 +409,7 @@ Public Class LibraryTests
         End With
     End Sub
 
-    ' Rules under J26: CheckSetValue marks a set value outside Min..Max or outside the value
+    ' CheckSetValue marks a set value outside Min..Max or outside the value
     ' descriptions; the encode still clamps, and a valid value clears the mark.
     <Fact>
     Public Sub SetValuesAreCheckedAgainstRangeAndDescriptions()

@@ -1,6 +1,6 @@
 Imports FarPoint.Win.Spread
 Imports FarPoint.Win.Spread.CellType
-''' <summary>J21: the spreadsheet input dialog (MessageInput with SpreadSheetInput); J5: its IP address and port dialogs.</summary>
+''' <summary>The spreadsheet input dialog (MessageInput with SpreadSheetInput); its IP address and port dialogs.</summary>
 <Collection("Program")>
 Public Class SpreadSheetInputTests
     Private ReadOnly P As ProgramFixture
@@ -288,7 +288,7 @@ Public Class SpreadSheetInputTests
         Assert.True(Closed(M))
         Assert.Equal(-1, P.Ui(Function() M.info.SpreadInput.Info.InputArray.Controls.ActivatedRow))
     End Sub
-    ' J5: the GARVIDEX tab's IPAddress button; a wrong address asks again.
+    ' The GARVIDEX tab's IPAddress button; a wrong address asks again.
     <Fact>
     Public Sub IPAddressDialogAsksAgainForAWrongAddressAndTakesARightOne()
         Dim G = TestForm.PIF.GARVIDEX.GARVIDEXControl
@@ -309,7 +309,7 @@ Public Class SpreadSheetInputTests
         Assert.Equal(ProgramFixture.DeviceAddress, ClassGARVIDEX.Configuration.IpAddresses)
     End Sub
 
-    ' J5: the IPPort button; a port above 10004 is clamped to it.
+    ' The IPPort button; a port above 10004 is clamped to it.
     <Fact>
     Public Sub IPPortDialogClampsThePortToItsRange()
         Dim G = TestForm.PIF.GARVIDEX.GARVIDEXControl

@@ -1,4 +1,4 @@
-''' <summary>J1: the program's start and its shell.</summary>
+''' <summary>The program's start and its shell.</summary>
 <Collection("Program")>
 Public Class StartTests
     Private ReadOnly P As ProgramFixture
