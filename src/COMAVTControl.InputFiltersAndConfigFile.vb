@@ -61,10 +61,10 @@ Partial Public Class COMAVTControl
 
 
     ''' <summary>
-    ''' Despite its name this handles KeyUp, so the typed character is already in the text. A
+    ''' This handles KeyUp, so the typed character is already in the text. A
     ''' rejected key is undone by cutting the last character off the text, not the one at the caret.
     ''' </summary>
-    Private Sub tbSendID_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbSendID.KeyUp
+    Private Sub tbSendID_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbSendID.KeyUp
 
         Dim ExtendTest As Boolean
         Dim GARVIDEXId As String
@@ -129,7 +129,7 @@ Partial Public Class COMAVTControl
 
     End Sub
 
-    Private Sub tbRcvID_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbRcvID.KeyUp
+    Private Sub tbRcvID_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbRcvID.KeyUp
 
         Dim ExtendTest As Boolean
         Dim GARVIDEXId As String

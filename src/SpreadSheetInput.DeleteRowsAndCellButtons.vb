@@ -31,8 +31,8 @@ Partial Public Class SpreadSheetInput
             End Try
         Else
             Dim DeletedRowCount As Integer
-            ' Holds one entry per column because column widths are saved here, not row heights.
-            Dim RowHeight(EditSpread.ActiveSheet.ColumnCount - 1) As Integer
+            ' Holds the column widths, one entry per column.
+            Dim ColumnWidth(EditSpread.ActiveSheet.ColumnCount - 1) As Integer
 
             DeletedRowCount = 0
             Dim YStart As Integer = -1
@@ -57,8 +57,8 @@ Partial Public Class SpreadSheetInput
 
             If DeletedRowCount <> 0 Then
                 'Avoid the FarPoint Bug That Screws Up Row Heights When Deleting Rows
-                For RowHeightLoop As Integer = 0 To EditSpread.ActiveSheet.ColumnCount - 1
-                    RowHeight(RowHeightLoop) = EditSpread.ActiveSheet.GetColumnWidth(RowHeightLoop)
+                For ColumnWidthLoop As Integer = 0 To EditSpread.ActiveSheet.ColumnCount - 1
+                    ColumnWidth(ColumnWidthLoop) = EditSpread.ActiveSheet.GetColumnWidth(ColumnWidthLoop)
                 Next
 
                 For RemoveLoop As Integer = RowSelected.Length - 1 To 0 Step -1
@@ -74,8 +74,8 @@ Partial Public Class SpreadSheetInput
                     EditSpread.ActiveSheet.SetActiveCell(YStart - 1, 0)
                 End If
 
-                For RowHeightLoop As Integer = 0 To EditSpread.ActiveSheet.ColumnCount - 1
-                    EditSpread.ActiveSheet.SetColumnWidth(RowHeightLoop, RowHeight(RowHeightLoop))
+                For ColumnWidthLoop As Integer = 0 To EditSpread.ActiveSheet.ColumnCount - 1
+                    EditSpread.ActiveSheet.SetColumnWidth(ColumnWidthLoop, ColumnWidth(ColumnWidthLoop))
                 Next
 
                 Try

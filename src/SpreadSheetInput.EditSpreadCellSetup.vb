@@ -249,13 +249,13 @@ Partial Public Class SpreadSheetInput
             ' This passes for any non-null string, including an empty one. An empty string splits
             ' into one entry, so the labels stay empty.
             If Info.InputArray.Edit.Array.Cells(RowIdx, ColumnIdx).Text.Array.Length >= 0 Then
-                Dim variabd() As String = Info.InputArray.Edit.Array.Cells(RowIdx, ColumnIdx).Text.Array.Split("|")
+                Dim CheckBoxLabels() As String = Info.InputArray.Edit.Array.Cells(RowIdx, ColumnIdx).Text.Array.Split("|")
                 ' Custom labels apply only to exactly two entries whose first is not "TRUE" in any
                 ' case. "Yes|No" gives TextTrue "Yes" and TextFalse "No". "True|False" keeps the
                 ' empty labels, so only the literal TRUE test below decides the value.
-                If variabd.Length = 2 AndAlso variabd(0).ToUpper <> "TRUE" Then
-                    mchk.TextTrue = variabd(0)
-                    mchk.TextFalse = variabd(1)
+                If CheckBoxLabels.Length = 2 AndAlso CheckBoxLabels(0).ToUpper <> "TRUE" Then
+                    mchk.TextTrue = CheckBoxLabels(0)
+                    mchk.TextFalse = CheckBoxLabels(1)
                 End If
             End If
             MyCell.CellType = mchk

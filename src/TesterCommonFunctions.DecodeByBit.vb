@@ -28,7 +28,7 @@ Partial Module TesterCommonFunctions
 		Dim BitMultiplexMask As UInt64 = 1
 
 		Dim tmpMultiplexByteIdx As Integer
-		Dim tmpMultiplexBitMask As Integer
+		Dim tmpMultiplexBitIdx As Integer
 
 		Dim DescriptionFound As Boolean
 		Dim ValueTemp As ClassGARVIDEX.ValueStruct
@@ -133,11 +133,11 @@ Partial Module TesterCommonFunctions
 						BitMappingByteOrderMotorola = DecodeParameters.StartBit - DecodeParameters.ByteIdx * 8
 					End If
 
-					' Saves the signal's starting byte and bit position. tmpMultiplexBitMask
-					' holds the position 0–7, not a mask, which is why the mask is rebuilt by
-					' doubling after the restore.
+					' Saves the signal's starting byte and bit position. tmpMultiplexBitIdx
+					' holds the position 0–7, so the mask is rebuilt by doubling after the
+					' restore.
 					tmpMultiplexByteIdx = DecodeParameters.ByteIdx
-					tmpMultiplexBitMask = BitMappingByteOrderMotorola
+					tmpMultiplexBitIdx = BitMappingByteOrderMotorola
 
 					BitMask = 1
 
@@ -202,7 +202,7 @@ Partial Module TesterCommonFunctions
 							DecodeParameters.ByteIdx = tmpMultiplexByteIdx
 							' Restores the saved start so the full read begins at the same bit
 							' as the first pass.
-							BitMappingByteOrderMotorola = tmpMultiplexBitMask
+							BitMappingByteOrderMotorola = tmpMultiplexBitIdx
 
 							BitMask = 1
 
@@ -713,7 +713,7 @@ Partial Module TesterCommonFunctions
 				End If
 
 				tmpMultiplexByteIdx = DecodeParameters.ByteIdx
-				tmpMultiplexBitMask = BitMappingByteOrderMotorola
+				tmpMultiplexBitIdx = BitMappingByteOrderMotorola
 
 				BitMask = 1
 
@@ -770,7 +770,7 @@ Partial Module TesterCommonFunctions
 						' Now rest all to the start of the Multiplex Decode
 						'----------------------------------------------------------------------------------
 						DecodeParameters.ByteIdx = tmpMultiplexByteIdx
-						BitMappingByteOrderMotorola = tmpMultiplexBitMask
+						BitMappingByteOrderMotorola = tmpMultiplexBitIdx
 
 						BitMask = 1
 

@@ -497,11 +497,11 @@ Partial Module TesterCommonFunctions
                     ' The checksum rule is that the fourth byte must equal the sum of the first
                     ' three XOR 255. For 01 02 03 the sum is 6, and 6 Xor 255 = 249 = F9, so
                     ' "010203F9" passes.
-                    Dim CSir As Integer
-                    CSir = CInt(Val32("&H" & strHexByteArray.Substring(0, 2)))
-                    CSir += CInt(Val32("&H" & strHexByteArray.Substring(2, 2)))
-                    CSir += CInt(Val32("&H" & strHexByteArray.Substring(4, 2)))
-                    If (CSir Xor 255) = CInt(Val32("&H" & strHexByteArray.Substring(6, 2))) Then
+                    Dim ByteSum As Integer
+                    ByteSum = CInt(Val32("&H" & strHexByteArray.Substring(0, 2)))
+                    ByteSum += CInt(Val32("&H" & strHexByteArray.Substring(2, 2)))
+                    ByteSum += CInt(Val32("&H" & strHexByteArray.Substring(4, 2)))
+                    If (ByteSum Xor 255) = CInt(Val32("&H" & strHexByteArray.Substring(6, 2))) Then
                         ' When the checksum passes, Actual becomes the raw 8-digit hex including
                         ' the checksum byte, typed STRING, in place of the slash-joined text.
                         ValueUpd.Actual = strHexByteArray
@@ -511,7 +511,7 @@ Partial Module TesterCommonFunctions
                     Else
                         ' The message shows the expected checksum as two hex digits. The return
                         ' value stays False even though the error type is Decode.
-                        ValueUpd._Error.Text = "DecodeByte:ETBCCALDate:Cksum: Data: " & strHexByteArray & " Expected: " & Hex(CSir Xor 255).PadLeft(2, "0") & " RawData: " & ValueUpd.Decoded
+                        ValueUpd._Error.Text = "DecodeByte:ETBCCALDate:Cksum: Data: " & strHexByteArray & " Expected: " & Hex(ByteSum Xor 255).PadLeft(2, "0") & " RawData: " & ValueUpd.Decoded
                         ValueUpd._Error.Type = ClassGARVIDEX.ValueStruct.ErrorTypes.Decode
                         ValueUpd.Actual &= ValueUpd._Error.Text
                     End If
