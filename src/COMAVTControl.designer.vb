@@ -430,7 +430,7 @@ Partial Class COMAVTControl
         Me.cbDisplayCOMEnabled.Location = New System.Drawing.Point(349, 0)
         Me.cbDisplayCOMEnabled.Name = "cbDisplayCOMEnabled"
         Me.cbDisplayCOMEnabled.Size = New System.Drawing.Size(65, 17)
-        Me.cbDisplayCOMEnabled.TabIndex = DisplayCOMSpreadRowHeight
+        Me.cbDisplayCOMEnabled.TabIndex = 24
         Me.cbDisplayCOMEnabled.Text = "Enabled"
         Me.cbDisplayCOMEnabled.UseVisualStyleBackColor = True
         '

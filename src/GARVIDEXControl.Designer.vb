@@ -536,7 +536,7 @@ Partial Class GARVIDEXControl
         'rb4M_HS
         '
         Me.rb4M_HS.AutoSize = True
-        Me.rb4M_HS.Location = New System.Drawing.Point(12, GARVIDEXIpAddressCellParameterMinWidth)
+        Me.rb4M_HS.Location = New System.Drawing.Point(12, 50)
         Me.rb4M_HS.Name = "rb4M_HS"
         Me.rb4M_HS.Size = New System.Drawing.Size(57, 17)
         Me.rb4M_HS.TabIndex = 7
@@ -1086,7 +1086,7 @@ Partial Class GARVIDEXControl
         Me.cbClear.AutoSize = True
         Me.cbClear.Location = New System.Drawing.Point(474, 0)
         Me.cbClear.Name = "cbClear"
-        Me.cbClear.Size = New System.Drawing.Size(GARVIDEXIpAddressCellParameterMinWidth, 17)
+        Me.cbClear.Size = New System.Drawing.Size(50, 17)
         Me.cbClear.TabIndex = 26
         Me.cbClear.Text = "Clear"
         Me.cbClear.UseVisualStyleBackColor = True
@@ -1097,7 +1097,7 @@ Partial Class GARVIDEXControl
         Me.cbDisplayCOMEnabled.Location = New System.Drawing.Point(530, 0)
         Me.cbDisplayCOMEnabled.Name = "cbDisplayCOMEnabled"
         Me.cbDisplayCOMEnabled.Size = New System.Drawing.Size(65, 17)
-        Me.cbDisplayCOMEnabled.TabIndex = GARVIDEXIpAddressSpreadRowTextHeight
+        Me.cbDisplayCOMEnabled.TabIndex = 24
         Me.cbDisplayCOMEnabled.Text = "Enabled"
         Me.cbDisplayCOMEnabled.UseVisualStyleBackColor = True
         '
