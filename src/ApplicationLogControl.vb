@@ -127,7 +127,7 @@ Public Class ApplicationLogControl
                 WorkingLabel.BorderStyle = Windows.Forms.BorderStyle.None
                 WorkingLabel.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
                 WorkingLabel.Height = AppLogLegendsHeight
-                WorkingLabel.Top = 0
+                WorkingLabel.Top = AppLogLegendsTop
 
                 ' The width is measured with AutoSize on, then fixed at that width plus
                 ' SpacingWidth.
@@ -148,7 +148,7 @@ Public Class ApplicationLogControl
                 WorkingLabel.BorderStyle = Windows.Forms.BorderStyle.Fixed3D
                 WorkingLabel.TextAlign = System.Drawing.ContentAlignment.TopCenter
                 WorkingLabel.Height = AppLogLegendsHeight
-                WorkingLabel.Top = 0
+                WorkingLabel.Top = AppLogLegendsTop
                 LabelWidth = WorkingLabel.Width
                 WorkingLabel.AutoSize = False
                 WorkingLabel.Width = LabelWidth + SpacingWidth
@@ -355,13 +355,13 @@ Public Class ApplicationLogControl
                 ' -9999 or 1001 and above Program, -4000 to -4999 Limits. Any other code keeps the
                 ' row's current background.
                 If ErrorCode <= -1000 And ErrorCode >= -1999 Then
-                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(2))
+                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(AppLogErrorType.File))
                 ElseIf ErrorCode <= -2000 And ErrorCode >= -3999 Then
-                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(1))
+                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(AppLogErrorType.Controls))
                 ElseIf ((ErrorCode <= -9000 And ErrorCode >= -9999) OrElse (ErrorCode >= 1001)) Then
-                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(0))
+                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(AppLogErrorType.Program))
                 ElseIf ErrorCode <= -4000 And ErrorCode >= -4999 Then
-                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(3))
+                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(AppLogErrorType.Limits))
                 End If
 
             End If
@@ -566,13 +566,13 @@ Public Class ApplicationLogControl
                 ' Same colour ranges as in PutDataApplicationLog, except that the positive Program
                 ' range starts at 1012.
                 If (iErrorCode <= -1000 And iErrorCode >= -1999) Then
-                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(2))
+                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(AppLogErrorType.File))
                 ElseIf (iErrorCode <= -2000 And iErrorCode >= -3999) Then
-                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(1))
+                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(AppLogErrorType.Controls))
                 ElseIf ((iErrorCode <= -9000 And iErrorCode >= -9999) OrElse (iErrorCode >= 1012)) Then
-                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(0))
+                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(AppLogErrorType.Program))
                 ElseIf (iErrorCode <= -4000 And iErrorCode >= -4999) Then
-                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(3))
+                    WorkingRow.BackColor = Color.FromName(AppLogErrorColors(AppLogErrorType.Limits))
                 End If
 
                 ViewApplicationLogRow += 1

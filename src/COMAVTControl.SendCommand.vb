@@ -218,9 +218,9 @@ Partial Public Class COMAVTControl
                                 End If                '======================================================= END CANFD
 
                                 ' The same Type value selects the RcvMsg slot and the XmitMsg
-                                ' queue used below, and matches the 6 passed to
-                                ' FixCOMMsgPaddingAndHeaderInfo. Keep all of them in step.
-                                CANMessage.Msg.Type = 6
+                                ' queue used below, and is passed to
+                                ' FixCOMMsgPaddingAndHeaderInfo.
+                                CANMessage.Msg.Type = ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands
                                 If CInt((XmitMsg.Trim.Length + 1) / 3) <= MessageByteLen Then
                                     CANMessage.Msg.Rcv.Expected.Id = ClassGARVIDEX.ClassCOMHandler.DBConfiguration.GetCANIDUInt32(tbRcvID.Text.Trim, CANMessage.Msg.Rcv.Expected.Id29Bit, CANMessage.Msg.Rcv.Expected.IdHex, CANMessage.Msg.Rcv.Expected.IdHexPadded)
                                     ' An empty receive ID is accepted even though parsing it
@@ -263,7 +263,7 @@ Partial Public Class COMAVTControl
                                         End If
 
                                         If cbAVTISO15765.Checked Then
-                                            ClassGARVIDEX.ClassCOMHandler.DBConfiguration.FixCOMMsgPaddingAndHeaderInfo(CANMessage.Msg, 6)  'Pad if necessary
+                                            ClassGARVIDEX.ClassCOMHandler.DBConfiguration.FixCOMMsgPaddingAndHeaderInfo(CANMessage.Msg, ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands)  'Pad if necessary
                                             Dim GARVIDEXDataBytesTmp() As Byte = CANMessage.Msg.Xmit.GARVIDEXDataBytes
                                             ' ReDim takes an upper bound, so this grows the array
                                             ' by two bytes. The downward loop then moves bytes 1
@@ -290,7 +290,7 @@ Partial Public Class COMAVTControl
                                             CANMessage.Msg.Xmit.GARVIDEXMessage = ConvertBytestoString(GARVIDEXDataBytesTmp, True)
                                             CANMessage.Msg.Xmit.DataEncoded = CANMessage.Msg.Xmit.GARVIDEXMessage
                                         Else
-                                            ClassGARVIDEX.ClassCOMHandler.DBConfiguration.FixCOMMsgPaddingAndHeaderInfo(CANMessage.Msg, 6)  'Setup GARVIDEXMessage
+                                            ClassGARVIDEX.ClassCOMHandler.DBConfiguration.FixCOMMsgPaddingAndHeaderInfo(CANMessage.Msg, ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands)  'Setup GARVIDEXMessage
                                         End If
                                         TestForm.TestInfo.GARVIDEXDebugCOMSND = CANMessage
                                         ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, _GARVIDEXOffsetOfDUTIdx).CAN(CANMessage.Msg.GARVIDEX.Port.Idx).XmitMsg(CANMessage.Msg.Type).Enqueue(CANMessage)
@@ -317,7 +317,7 @@ Partial Public Class COMAVTControl
                                 CANMessage.Msg.Xmit.DLC = CInt((CANMessage.Msg.Xmit.FixedData.Length + 1) / 3)
                                 CANMessage.Msg.Xmit._423.EDL = ClassGARVIDEX.EDL.NA
                                 CANMessage.Msg.Xmit._423.BRS = ClassGARVIDEX.BRS.NA
-                                CANMessage.Msg.Type = 6
+                                CANMessage.Msg.Type = ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands
                                 CANMessage.Msg.Xmit.LIN.Master = 1  'Master
                                 If CInt((XmitMsg.Trim.Length + 1) / 3) <= MessageByteLen Then
                                     CANMessage.Msg.Rcv.Expected.Id = ClassGARVIDEX.ClassCOMHandler.DBConfiguration.GetLINIDUint32(tbRcvID.Text.Trim, CANMessage.Msg.Rcv.Expected.IdHex, CANMessage.Msg.Rcv.Expected.IdHexPadded)
@@ -332,7 +332,7 @@ Partial Public Class COMAVTControl
                                         ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, _GARVIDEXOffsetOfDUTIdx).LIN(CANMessage.Msg.GARVIDEX.Port.Idx).RcvMsg(CANMessage.Msg.Type).ACT = Nothing
                                         TestForm.TestInfo.GARVIDEXDebugCOMSND = CANMessage
                                         CANMessage.Msg.Xmit.DataToEncodeInMsgFlg = True
-                                        ClassGARVIDEX.ClassCOMHandler.DBConfiguration.FixCOMMsgPaddingAndHeaderInfo(CANMessage.Msg, 6)  'Pad if necessary and Setup GARVIDEXMessage
+                                        ClassGARVIDEX.ClassCOMHandler.DBConfiguration.FixCOMMsgPaddingAndHeaderInfo(CANMessage.Msg, ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands)  'Pad if necessary and Setup GARVIDEXMessage
                                         ClassGARVIDEX.Configuration.GARVIDEX(_DUTidx, _GARVIDEXOffsetOfDUTIdx).LIN(CANMessage.Msg.GARVIDEX.Port.Idx).XmitMsg(CANMessage.Msg.Type).Enqueue(CANMessage)
                                     Else
                                         tbRcvID.BackColor = TesterParameters.TextError
@@ -364,7 +364,7 @@ Partial Public Class COMAVTControl
                             CANMessage.Msg.Xmit.Id = ClassGARVIDEX.ClassCOMHandler.DBConfiguration.GetCANIDUInt32(tbSendID.Text.Trim, CANMessage.Msg.Xmit.Id29bit, CANMessage.Msg.Xmit.IdHex, CANMessage.Msg.Xmit.IdHexPadded)
                             CANMessage.Msg.Xmit.DataEncoded = XmitMsg
                             CANMessage.Msg.Xmit.DLC = CInt((CANMessage.Msg.Xmit.DataEncoded.Trim.Length + 1) / 3)
-                            CANMessage.Msg.Type = 6
+                            CANMessage.Msg.Type = ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands
                             If tbSendID.Text.Trim.Length > 0 Then
                                 CANMessage.Msg.Rcv.Expected.Id = ClassGARVIDEX.ClassCOMHandler.DBConfiguration.GetCANIDUInt32(tbRcvID.Text.Trim, CANMessage.Msg.Rcv.Expected.Id29Bit, CANMessage.Msg.Rcv.Expected.IdHex, CANMessage.Msg.Rcv.Expected.IdHexPadded)
                                 CANMessage.Msg.Rcv.Expected.Mask = ClassGARVIDEX.Configuration.GARVIDEXExtra(_ExtraGARVIDEXNo).CAN(CANMessage.Msg.GARVIDEX.Port.Idx).RcvrMsgMask
@@ -375,7 +375,7 @@ Partial Public Class COMAVTControl
                                 ClassGARVIDEX.Configuration.GARVIDEXExtra(_ExtraGARVIDEXNo).CAN(CANMessage.Msg.GARVIDEX.Port.Idx).RcvMsg(CANMessage.Msg.Type).ACT = Nothing
                                 CANMessage.Msg.Xmit.FixedData = XmitMsg
                                 CANMessage.Msg.Xmit.DataToEncodeInMsgFlg = True
-                                ClassGARVIDEX.ClassCOMHandler.DBConfiguration.FixCOMMsgPaddingAndHeaderInfo(CANMessage.Msg, 6)  'Setup GARVIDEXMessage
+                                ClassGARVIDEX.ClassCOMHandler.DBConfiguration.FixCOMMsgPaddingAndHeaderInfo(CANMessage.Msg, ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands)  'Setup GARVIDEXMessage
                                 TestForm.TestInfo.GARVIDEXDebugCOMSND = CANMessage
                                 ClassGARVIDEX.Configuration.GARVIDEXExtra(_ExtraGARVIDEXNo).CAN(CANMessage.Msg.GARVIDEX.Port.Idx).XmitMsg(CANMessage.Msg.Type).Enqueue(CANMessage)
                             End If

@@ -68,7 +68,7 @@ Partial Public Class COMAVTControl
                     If (TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.Channel.Type = ClassGARVIDEX.ChannelTypes.CAN) Then
                         Dim RcvMsg As ClassGARVIDEX.ClassCOMMessage = ClassGARVIDEX.Configuration.GARVIDEX(TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.Idx, TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.OffsetOfDUTIdx).CAN(TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.Port.Idx).RcvMsg(TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.Type).ACT
                         If (Not IsNothing(RcvMsg)) Then
-                            If (RcvMsg.Msg.GARVIDEX.ModelType <> ClassGARVIDEX.GARVIDEXModelTypes.None) AndAlso (RcvMsg.Msg.Type = 6) Then
+                            If (RcvMsg.Msg.GARVIDEX.ModelType <> ClassGARVIDEX.GARVIDEXModelTypes.None) AndAlso (RcvMsg.Msg.Type = ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands) Then
                                 DisplayReceivedPacket(RcvMsg.Msg.Rcv.Data.Actual)
                                 ' Cleared only once a reply has been displayed, so it shows once.
                                 ' Until then it is rechecked every pass, with no timeout here.
@@ -78,7 +78,7 @@ Partial Public Class COMAVTControl
                     ElseIf (TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.Channel.Type = ClassGARVIDEX.ChannelTypes.LIN) Then
                         Dim RcvMsg As ClassGARVIDEX.ClassCOMMessage = ClassGARVIDEX.Configuration.GARVIDEX(TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.Idx, TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.OffsetOfDUTIdx).LIN(TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.Port.Idx).RcvMsg(TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.Type).ACT
                         If (Not IsNothing(RcvMsg)) Then
-                            If (RcvMsg.Msg.GARVIDEX.ModelType <> ClassGARVIDEX.GARVIDEXModelTypes.None) AndAlso (RcvMsg.Msg.Type = 6) Then
+                            If (RcvMsg.Msg.GARVIDEX.ModelType <> ClassGARVIDEX.GARVIDEXModelTypes.None) AndAlso (RcvMsg.Msg.Type = ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands) Then
                                 DisplayReceivedPacket(RcvMsg.Msg.Rcv.Data.Actual)
                                 TestForm.TestInfo.GARVIDEXDebugCOMSND = Nothing
                             End If
@@ -87,7 +87,7 @@ Partial Public Class COMAVTControl
                 ElseIf (Not IsNothing(TestForm.TestInfo.GARVIDEXDebugCOMSND)) AndAlso (TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.OffsetOfDUTIdx = -1) AndAlso (ClassGARVIDEX.Configuration.GARVIDEXExtraCnt > 0) AndAlso (TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.Type = 6) Then
                     Dim RcvMsg As ClassGARVIDEX.ClassCOMMessage = ClassGARVIDEX.Configuration.GARVIDEXExtra(TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.Idx).CAN(TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.GARVIDEX.Port.Idx).RcvMsg(TestForm.TestInfo.GARVIDEXDebugCOMSND.Msg.Type).ACT
                     If (Not IsNothing(RcvMsg)) Then
-                        If (RcvMsg.Msg.GARVIDEX.ModelType <> ClassGARVIDEX.GARVIDEXModelTypes.None) AndAlso (RcvMsg.Msg.Type = 6) Then
+                        If (RcvMsg.Msg.GARVIDEX.ModelType <> ClassGARVIDEX.GARVIDEXModelTypes.None) AndAlso (RcvMsg.Msg.Type = ClassGARVIDEX.RcvAndXmitMsgTypes.DiagnosticsCommands) Then
                             DisplayReceivedPacket(RcvMsg.Msg.Rcv.Data.Actual)
                             TestForm.TestInfo.GARVIDEXDebugCOMSND = Nothing
                         End If

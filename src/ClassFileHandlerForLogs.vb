@@ -97,17 +97,17 @@ Public Class ClassFileHandlerForLogs
     ''' </summary>
     Default ReadOnly Property TestLogFileSequenceNumber(ByVal DUTIdx As Integer) As String
         Get
-            Return TestLogs(DUTIdx).FileSequenceNumber.ToString.PadLeft(9, CChar("0"))
+            Return TestLogs(DUTIdx).FileSequenceNumber.ToString.PadLeft(TotalSequenceDigits, CChar("0"))
         End Get
     End Property
     ReadOnly Property ErrorLogFileSequenceNumber(ByVal DUTIdx As Integer) As String
         Get
-            Return ErrorLogs(DUTIdx).FileSequenceNumber.ToString.PadLeft(9, CChar("0"))
+            Return ErrorLogs(DUTIdx).FileSequenceNumber.ToString.PadLeft(TotalSequenceDigits, CChar("0"))
         End Get
     End Property
     ReadOnly Property PassFailLogFileSequenceNumber(ByVal DUTIdx As Integer) As String
         Get
-            Return PassFailLogs(DUTIdx).FileSequenceNumber.ToString.PadLeft(9, CChar("0"))
+            Return PassFailLogs(DUTIdx).FileSequenceNumber.ToString.PadLeft(TotalSequenceDigits, CChar("0"))
         End Get
     End Property
     ''' <summary>
@@ -1632,8 +1632,7 @@ Public Class ClassFileHandlerForLogs
     ''' </summary>
     Public Const MaxLineCount As Integer = 32000
     ''' <summary>
-    ''' The width of the zero-padded sequence number in file names. The sequence-number properties
-    ''' pad to the same 9 digits with a literal.
+    ''' The width of the zero-padded sequence number in file names.
     ''' </summary>
     Public Const TotalSequenceDigits As Integer = 9
     ''' <summary>

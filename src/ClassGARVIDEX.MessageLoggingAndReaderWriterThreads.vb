@@ -269,18 +269,18 @@ Partial Public Class ClassGARVIDEX
                         If COMSND.Msg.GARVIDEX.Idx >= 0 AndAlso COMSND.Msg.GARVIDEX.OffsetOfDUTIdx >= 0 AndAlso (LogCOMTraffic) AndAlso KeepCollecting > 0 Then
                             ' DUT traffic goes to this handler's adapter log using the header of
                             ' offset 0, so all offsets of one adapter share that header.
-                            ClassFileHandlerForLogs.WriteFile(Me._GARVIDEXIdx, 0, 5, True, logstring.ToString, Configuration.GARVIDEX(Me._GARVIDEXIdx, 0).COMHandler.HeaderCOMLog, True)
+                            ClassFileHandlerForLogs.WriteFile(Me._GARVIDEXIdx, 0, ClassFileHandlerForLogs.FileIdentification.DiagnosticTrafficCOM, True, logstring.ToString, Configuration.GARVIDEX(Me._GARVIDEXIdx, 0).COMHandler.HeaderCOMLog, True)
                         ElseIf COMSND.Msg.GARVIDEX.Idx >= 0 AndAlso COMSND.Msg.GARVIDEX.OffsetOfDUTIdx = -1 AndAlso (LogExtraCOMTraffic) AndAlso KeepCollecting > 0 Then
-                            ClassFileHandlerForLogs.WriteFile(COMSND.Msg.GARVIDEX.Idx, 0, 3, True, logstring.ToString, Configuration.GARVIDEXExtra(COMSND.Msg.GARVIDEX.Idx).COMHandler.HeaderCOMLog, True)
+                            ClassFileHandlerForLogs.WriteFile(COMSND.Msg.GARVIDEX.Idx, 0, ClassFileHandlerForLogs.LogFileTypes.ExtraCAN_, True, logstring.ToString, Configuration.GARVIDEXExtra(COMSND.Msg.GARVIDEX.Idx).COMHandler.HeaderCOMLog, True)
                         End If
                         'Breakup the data into pieces
                         'Create header for every piece of data
                         If KeepCollecting > 0 Then
                             ' Display queues are capped at 10000 entries. Lines beyond that are
                             ' dropped instead of waiting.
-                            If DisplayCOMTraffic AndAlso DisplayMsgCOMQueue.Count < 10000 Then DisplayMsgCOMQueue.Enqueue(logstring.ToString)
+                            If DisplayCOMTraffic AndAlso DisplayMsgCOMQueue.Count < DisplayMsgCOMQueueMaxCount Then DisplayMsgCOMQueue.Enqueue(logstring.ToString)
                             'Display GARVIDEX Msgs
-                            If Configuration.DisplayAVTCMDMessageTraffic AndAlso COMSND.Msg.GARVIDEX.Channel.Type = ChannelTypes.GARVIDEX AndAlso DisplayAVTCMDMessageTrafficQueue.Count < 10000 Then DisplayAVTCMDMessageTrafficQueue.Enqueue(logstring.ToString)
+                            If Configuration.DisplayAVTCMDMessageTraffic AndAlso COMSND.Msg.GARVIDEX.Channel.Type = ChannelTypes.GARVIDEX AndAlso DisplayAVTCMDMessageTrafficQueue.Count < DisplayAVTCMDMessageTrafficQueueMaxCount Then DisplayAVTCMDMessageTrafficQueue.Enqueue(logstring.ToString)
                         End If
                     Loop While byteidx < data.Length
                 End If
@@ -331,14 +331,14 @@ Partial Public Class ClassGARVIDEX
                 ' LogCOMTraffic takes precedence. The extra-adapter log is used only when it is
                 ' off.
                 If LogCOMTraffic Then
-                    ClassFileHandlerForLogs.WriteFile(Me._GARVIDEXIdx, 0, 5, True, data.ToString, Configuration.GARVIDEX(Me._GARVIDEXIdx, 0).COMHandler.GARVIDEXHeaderCOMLog, True)
+                    ClassFileHandlerForLogs.WriteFile(Me._GARVIDEXIdx, 0, ClassFileHandlerForLogs.FileIdentification.DiagnosticTrafficCOM, True, data.ToString, Configuration.GARVIDEX(Me._GARVIDEXIdx, 0).COMHandler.GARVIDEXHeaderCOMLog, True)
                 ElseIf LogExtraCOMTraffic Then
-                    ClassFileHandlerForLogs.WriteFile(Me._GARVIDEXExtraIdx, 0, 3, True, data.ToString, Configuration.GARVIDEXExtra(Me._GARVIDEXExtraIdx).COMHandler.GARVIDEXHeaderCOMLog, True)
+                    ClassFileHandlerForLogs.WriteFile(Me._GARVIDEXExtraIdx, 0, ClassFileHandlerForLogs.LogFileTypes.ExtraCAN_, True, data.ToString, Configuration.GARVIDEXExtra(Me._GARVIDEXExtraIdx).COMHandler.GARVIDEXHeaderCOMLog, True)
                 End If
 
-                If DisplayCOMTraffic AndAlso DisplayMsgCOMQueue.Count < 10000 Then DisplayMsgCOMQueue.Enqueue(data.ToString)
+                If DisplayCOMTraffic AndAlso DisplayMsgCOMQueue.Count < DisplayMsgCOMQueueMaxCount Then DisplayMsgCOMQueue.Enqueue(data.ToString)
                 'Display GARVIDEX Msgs
-                If Configuration.DisplayAVTCMDMessageTraffic AndAlso DisplayAVTCMDMessageTrafficQueue.Count < 10000 Then DisplayAVTCMDMessageTrafficQueue.Enqueue(data.ToString)
+                If Configuration.DisplayAVTCMDMessageTraffic AndAlso DisplayAVTCMDMessageTrafficQueue.Count < DisplayAVTCMDMessageTrafficQueueMaxCount Then DisplayAVTCMDMessageTrafficQueue.Enqueue(data.ToString)
 
             End If
         End Sub
@@ -530,7 +530,7 @@ Partial Public Class ClassGARVIDEX
                                     Next
                                     If Not PacketProcessed AndAlso ComSnd.Msg.Rcv.Data.Actual.Length > 0 Then
                                         'catch unexpected
-                                        ComSnd.Msg.Type = 0
+                                        ComSnd.Msg.Type = RcvAndXmitMsgTypes.Unknown
                                         ' Unexpected LIN packets go into slot 0, so only the
                                         ' latest one is kept.
                                         Configuration.GARVIDEX(Me._GARVIDEXIdx, Me._GARVIDEXOffsetOfDUTIdx).LIN(ComSnd.Msg.GARVIDEX.Port.Idx).RcvMsg(ComSnd.Msg.Type).ACT = ComSnd

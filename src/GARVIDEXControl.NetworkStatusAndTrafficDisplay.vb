@@ -535,7 +535,7 @@ Partial Public Class GARVIDEXControl
         If GARVIDEXExtraPortName.Trim().Length = 0 Then
             ' At 30000 rows the oldest row is removed before one is appended, so the grid never
             ' holds more than 30000 rows.
-            If Me.DisplayCOMSpread.Sheets(0).RowCount > 29999 Then
+            If Me.DisplayCOMSpread.Sheets(0).RowCount > InfoStruct.Defaults.COMDisplayMaxLines Then
                 Me.DisplayCOMSpread.Sheets(0).Rows(0).Remove()
             End If
 
@@ -574,7 +574,7 @@ Partial Public Class GARVIDEXControl
                 End If
             End If
         Else
-            If Me.DisplayCOMSpread.Sheets(0).RowCount > 29999 Then
+            If Me.DisplayCOMSpread.Sheets(0).RowCount > InfoStruct.Defaults.COMDisplayMaxLines Then
                 Me.DisplayCOMSpread.Sheets(0).Rows(0).Remove()
             End If
 
