@@ -158,14 +158,12 @@ Partial Public Class ClassGARVIDEX
 
         Private Function ByteToHex(ByVal ch As Byte) As String
             ' Pads to two digits. For example, 10 gives "0A".
-            Dim strTemp As String = Hex(ch).PadLeft(2, "0")
-            Return (strTemp)
+            Return Hex(ch).PadLeft(2, "0")
         End Function
 
         Private Function Int16ToHex(ByVal i16 As Int16) As String
             ' Writes the high byte first. For example, &H1234 gives "12 34".
-            Dim strTemp As String = ByteToHex((i16 And &HFFFF) \ 256) & " " & ByteToHex((i16 And &HFFFF) Mod 256)
-            Return (strTemp)
+            Return ByteToHex((i16 And &HFFFF) \ 256) & " " & ByteToHex((i16 And &HFFFF) Mod 256)
         End Function
 
         ''' <summary>

@@ -90,7 +90,7 @@ Partial Public Class ClassGARVIDEX
 						Next iIdx
 						COMSND.Msg.PacketIdx = 0
 						LogCOMMessage(COMSND, True)
-						_Port.Write(COMSND.Msg.Xmit.GARVIDEXDataBytes, 0, CShort(CShort(COMSND.Msg.Xmit.GARVIDEXDataBytes(0) + 1)))
+						_Port.Write(COMSND.Msg.Xmit.GARVIDEXDataBytes, 0, CShort(COMSND.Msg.Xmit.GARVIDEXDataBytes(0) + 1))
 						While True
 							' Poll every 1 ms until RcvExpectedFlowId reads UInteger.MaxValue
 							' again or the timeout in seconds passes. On timeout the rest is not
@@ -164,7 +164,7 @@ Partial Public Class ClassGARVIDEX
 										End If
 										COMSND.Msg.PacketIdx += 1
 										LogCOMMessage(COMSND, True)
-										_Port.Write(COMSND.Msg.Xmit.GARVIDEXDataBytes, 0, CShort(CShort(COMSND.Msg.Xmit.GARVIDEXDataBytes(0) + 1)))
+										_Port.Write(COMSND.Msg.Xmit.GARVIDEXDataBytes, 0, CShort(COMSND.Msg.Xmit.GARVIDEXDataBytes(0) + 1))
 										IdByte += 1
 										' The sequence byte runs from 0x21 to 0x2F, then wraps to
 										' 0x20.

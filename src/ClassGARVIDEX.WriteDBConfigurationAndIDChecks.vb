@@ -309,7 +309,7 @@ Partial Public Class ClassGARVIDEX
                         ' The ID is treated as 29-bit when its value is above 2047 (0x7FF, the
                         ' largest 11-bit value) or when the text starts with "+". The "+" is
                         ' checked on the untrimmed text, so it must be the very first character.
-                        If ((CType(IdUInt32, UInt32) > CType(2047, UInt32)) OrElse (ID.Substring(0, 1) = "+")) Then
+                        If ((IdUInt32 > CType(2047, UInt32)) OrElse (ID.Substring(0, 1) = "+")) Then
                             Id29Bit = True
                             IDHex = "+0x" & Hex(IdUInt32)
                             ' Example: 0x18DAF110 gives IDHex "+0x18DAF110" and IDHexPadded "18 DA
@@ -516,140 +516,138 @@ Partial Public Class ClassGARVIDEX
 
             ''' <summary>
             ''' Numeric form of the mapping in FixLINIDHex, e.g. 2 gives 0x42 (66). Inputs above 63
-            ''' are returned unchanged. Every listed constant is below 256, so the And &amp;HFF
-            ''' masks leave each value as it is.
+            ''' are returned unchanged.
             ''' </summary>
             Private Function FixLINID(Id As UInt32) As UInt32
-                Dim tmp = Id
-                Select Case tmp
-                    Case UInt32.Parse(0)
-                        Id = Convert.ToUInt32(128 And &HFF)
-                    Case UInt32.Parse(1)
-                        Id = Convert.ToUInt32(193 And &HFF)
-                    Case UInt32.Parse(2)
-                        Id = Convert.ToUInt32(66 And &HFF)
-                    Case UInt32.Parse(3)
-                        Id = Convert.ToUInt32(3 And &HFF)
-                    Case UInt32.Parse(4)
-                        Id = Convert.ToUInt32(196 And &HFF)
-                    Case UInt32.Parse(5)
-                        Id = Convert.ToUInt32(133 And &HFF)
-                    Case UInt32.Parse(6)
-                        Id = Convert.ToUInt32(6 And &HFF)
-                    Case UInt32.Parse(7)
-                        Id = Convert.ToUInt32(71 And &HFF)
-                    Case UInt32.Parse(8)
-                        Id = Convert.ToUInt32(8 And &HFF)
-                    Case UInt32.Parse(9)
-                        Id = Convert.ToUInt32(73 And &HFF)
-                    Case UInt32.Parse(10)
-                        Id = Convert.ToUInt32(202 And &HFF)
-                    Case UInt32.Parse(11)
-                        Id = Convert.ToUInt32(139 And &HFF)
-                    Case UInt32.Parse(12)
-                        Id = Convert.ToUInt32(76 And &HFF)
-                    Case UInt32.Parse(13)
-                        Id = Convert.ToUInt32(13 And &HFF)
-                    Case UInt32.Parse(14)
-                        Id = Convert.ToUInt32(142 And &HFF)
-                    Case UInt32.Parse(15)
-                        Id = Convert.ToUInt32(207 And &HFF)
-                    Case UInt32.Parse(16)
-                        Id = Convert.ToUInt32(80 And &HFF)
-                    Case UInt32.Parse(17)
-                        Id = Convert.ToUInt32(17 And &HFF)
-                    Case UInt32.Parse(18)
-                        Id = Convert.ToUInt32(146 And &HFF)
-                    Case UInt32.Parse(19)
-                        Id = Convert.ToUInt32(211 And &HFF)
-                    Case UInt32.Parse(20)
-                        Id = Convert.ToUInt32(20 And &HFF)
-                    Case UInt32.Parse(21)
-                        Id = Convert.ToUInt32(85 And &HFF)
-                    Case UInt32.Parse(22)
-                        Id = Convert.ToUInt32(214 And &HFF)
-                    Case UInt32.Parse(23)
-                        Id = Convert.ToUInt32(151 And &HFF)
-                    Case UInt32.Parse(24)
-                        Id = Convert.ToUInt32(216 And &HFF)
-                    Case UInt32.Parse(25)
-                        Id = Convert.ToUInt32(153 And &HFF)
-                    Case UInt32.Parse(26)
-                        Id = Convert.ToUInt32(26 And &HFF)
-                    Case UInt32.Parse(27)
-                        Id = Convert.ToUInt32(91 And &HFF)
-                    Case UInt32.Parse(28)
-                        Id = Convert.ToUInt32(156 And &HFF)
-                    Case UInt32.Parse(29)
-                        Id = Convert.ToUInt32(221 And &HFF)
-                    Case UInt32.Parse(30)
-                        Id = Convert.ToUInt32(94 And &HFF)
-                    Case UInt32.Parse(31)
-                        Id = Convert.ToUInt32(31 And &HFF)
-                    Case UInt32.Parse(32)
-                        Id = Convert.ToUInt32(32 And &HFF)
-                    Case UInt32.Parse(33)
-                        Id = Convert.ToUInt32(97 And &HFF)
-                    Case UInt32.Parse(34)
-                        Id = Convert.ToUInt32(226 And &HFF)
-                    Case UInt32.Parse(35)
-                        Id = Convert.ToUInt32(163 And &HFF)
-                    Case UInt32.Parse(36)
-                        Id = Convert.ToUInt32(100 And &HFF)
-                    Case UInt32.Parse(37)
-                        Id = Convert.ToUInt32(37 And &HFF)
-                    Case UInt32.Parse(38)
-                        Id = Convert.ToUInt32(166 And &HFF)
-                    Case UInt32.Parse(39)
-                        Id = Convert.ToUInt32(231 And &HFF)
-                    Case UInt32.Parse(40)
-                        Id = Convert.ToUInt32(168 And &HFF)
-                    Case UInt32.Parse(41)
-                        Id = Convert.ToUInt32(233 And &HFF)
-                    Case UInt32.Parse(42)
-                        Id = Convert.ToUInt32(106 And &HFF)
-                    Case UInt32.Parse(43)
-                        Id = Convert.ToUInt32(43 And &HFF)
-                    Case UInt32.Parse(44)
-                        Id = Convert.ToUInt32(236 And &HFF)
-                    Case UInt32.Parse(45)
-                        Id = Convert.ToUInt32(173 And &HFF)
-                    Case UInt32.Parse(46)
-                        Id = Convert.ToUInt32(46 And &HFF)
-                    Case UInt32.Parse(47)
-                        Id = Convert.ToUInt32(111 And &HFF)
-                    Case UInt32.Parse(48)
-                        Id = Convert.ToUInt32(240 And &HFF)
-                    Case UInt32.Parse(49)
-                        Id = Convert.ToUInt32(177 And &HFF)
-                    Case UInt32.Parse(50)
-                        Id = Convert.ToUInt32(50 And &HFF)
-                    Case UInt32.Parse(51)
-                        Id = Convert.ToUInt32(115 And &HFF)
-                    Case UInt32.Parse(52)
-                        Id = Convert.ToUInt32(180 And &HFF)
-                    Case UInt32.Parse(53)
-                        Id = Convert.ToUInt32(245 And &HFF)
-                    Case UInt32.Parse(54)
-                        Id = Convert.ToUInt32(118 And &HFF)
-                    Case UInt32.Parse(55)
-                        Id = Convert.ToUInt32(55 And &HFF)
-                    Case UInt32.Parse(56)
-                        Id = Convert.ToUInt32(120 And &HFF)
-                    Case UInt32.Parse(57)
-                        Id = Convert.ToUInt32(57 And &HFF)
-                    Case UInt32.Parse(58)
-                        Id = Convert.ToUInt32(186 And &HFF)
-                    Case UInt32.Parse(59)
-                        Id = Convert.ToUInt32(251 And &HFF)
-                    Case UInt32.Parse(60)
-                        Id = Convert.ToUInt32(60 And &HFF)
-                    Case UInt32.Parse(61)
-                        Id = Convert.ToUInt32(125 And &HFF)
-                    Case UInt32.Parse(62)
-                        Id = Convert.ToUInt32(254 And &HFF)
-                    Case UInt32.Parse(63)
-                        Id = Convert.ToUInt32(191 And &HFF)
+                Select Case Id
+                    Case 0
+                        Id = 128
+                    Case 1
+                        Id = 193
+                    Case 2
+                        Id = 66
+                    Case 3
+                        Id = 3
+                    Case 4
+                        Id = 196
+                    Case 5
+                        Id = 133
+                    Case 6
+                        Id = 6
+                    Case 7
+                        Id = 71
+                    Case 8
+                        Id = 8
+                    Case 9
+                        Id = 73
+                    Case 10
+                        Id = 202
+                    Case 11
+                        Id = 139
+                    Case 12
+                        Id = 76
+                    Case 13
+                        Id = 13
+                    Case 14
+                        Id = 142
+                    Case 15
+                        Id = 207
+                    Case 16
+                        Id = 80
+                    Case 17
+                        Id = 17
+                    Case 18
+                        Id = 146
+                    Case 19
+                        Id = 211
+                    Case 20
+                        Id = 20
+                    Case 21
+                        Id = 85
+                    Case 22
+                        Id = 214
+                    Case 23
+                        Id = 151
+                    Case 24
+                        Id = 216
+                    Case 25
+                        Id = 153
+                    Case 26
+                        Id = 26
+                    Case 27
+                        Id = 91
+                    Case 28
+                        Id = 156
+                    Case 29
+                        Id = 221
+                    Case 30
+                        Id = 94
+                    Case 31
+                        Id = 31
+                    Case 32
+                        Id = 32
+                    Case 33
+                        Id = 97
+                    Case 34
+                        Id = 226
+                    Case 35
+                        Id = 163
+                    Case 36
+                        Id = 100
+                    Case 37
+                        Id = 37
+                    Case 38
+                        Id = 166
+                    Case 39
+                        Id = 231
+                    Case 40
+                        Id = 168
+                    Case 41
+                        Id = 233
+                    Case 42
+                        Id = 106
+                    Case 43
+                        Id = 43
+                    Case 44
+                        Id = 236
+                    Case 45
+                        Id = 173
+                    Case 46
+                        Id = 46
+                    Case 47
+                        Id = 111
+                    Case 48
+                        Id = 240
+                    Case 49
+                        Id = 177
+                    Case 50
+                        Id = 50
+                    Case 51
+                        Id = 115
+                    Case 52
+                        Id = 180
+                    Case 53
+                        Id = 245
+                    Case 54
+                        Id = 118
+                    Case 55
+                        Id = 55
+                    Case 56
+                        Id = 120
+                    Case 57
+                        Id = 57
+                    Case 58
+                        Id = 186
+                    Case 59
+                        Id = 251
+                    Case 60
+                        Id = 60
+                    Case 61
+                        Id = 125
+                    Case 62
+                        Id = 254
+                    Case 63
+                        Id = 191
                 End Select
                 Return Id
             End Function
@@ -662,136 +660,135 @@ Partial Public Class ClassGARVIDEX
             ''' values, such as 3, map to themselves in both directions.
             ''' </summary>
             Public Function CheckLINID(Id As UInt32) As UInt32
-                Dim tmp = Id
-                Select Case tmp
-                    Case UInt32.Parse(128)
-                        Id = Convert.ToUInt32(0 And &HFF)
-                    Case UInt32.Parse(193)
-                        Id = Convert.ToUInt32(1 And &HFF)
-                    Case UInt32.Parse(66)
-                        Id = Convert.ToUInt32(2 And &HFF)
-                    Case UInt32.Parse(3)
-                        Id = Convert.ToUInt32(3 And &HFF)
-                    Case UInt32.Parse(196)
-                        Id = Convert.ToUInt32(4 And &HFF)
-                    Case UInt32.Parse(133)
-                        Id = Convert.ToUInt32(5 And &HFF)
-                    Case UInt32.Parse(6)
-                        Id = Convert.ToUInt32(6 And &HFF)
-                    Case UInt32.Parse(71)
-                        Id = Convert.ToUInt32(7 And &HFF)
-                    Case UInt32.Parse(8)
-                        Id = Convert.ToUInt32(8 And &HFF)
-                    Case UInt32.Parse(73)
-                        Id = Convert.ToUInt32(9 And &HFF)
-                    Case UInt32.Parse(202)
-                        Id = Convert.ToUInt32(10 And &HFF)
-                    Case UInt32.Parse(139)
-                        Id = Convert.ToUInt32(11 And &HFF)
-                    Case UInt32.Parse(76)
-                        Id = Convert.ToUInt32(12 And &HFF)
-                    Case UInt32.Parse(13)
-                        Id = Convert.ToUInt32(13 And &HFF)
-                    Case UInt32.Parse(142)
-                        Id = Convert.ToUInt32(14 And &HFF)
-                    Case UInt32.Parse(207)
-                        Id = Convert.ToUInt32(15 And &HFF)
-                    Case UInt32.Parse(80)
-                        Id = Convert.ToUInt32(16 And &HFF)
-                    Case UInt32.Parse(17)
-                        Id = Convert.ToUInt32(17 And &HFF)
-                    Case UInt32.Parse(146)
-                        Id = Convert.ToUInt32(18 And &HFF)
-                    Case UInt32.Parse(211)
-                        Id = Convert.ToUInt32(19 And &HFF)
-                    Case UInt32.Parse(20)
-                        Id = Convert.ToUInt32(20 And &HFF)
-                    Case UInt32.Parse(85)
-                        Id = Convert.ToUInt32(21 And &HFF)
-                    Case UInt32.Parse(214)
-                        Id = Convert.ToUInt32(22 And &HFF)
-                    Case UInt32.Parse(151)
-                        Id = Convert.ToUInt32(23 And &HFF)
-                    Case UInt32.Parse(216)
-                        Id = Convert.ToUInt32(24 And &HFF)
-                    Case UInt32.Parse(153)
-                        Id = Convert.ToUInt32(25 And &HFF)
-                    Case UInt32.Parse(26)
-                        Id = Convert.ToUInt32(26 And &HFF)
-                    Case UInt32.Parse(91)
-                        Id = Convert.ToUInt32(27 And &HFF)
-                    Case UInt32.Parse(156)
-                        Id = Convert.ToUInt32(28 And &HFF)
-                    Case UInt32.Parse(221)
-                        Id = Convert.ToUInt32(29 And &HFF)
-                    Case UInt32.Parse(94)
-                        Id = Convert.ToUInt32(30 And &HFF)
-                    Case UInt32.Parse(31)
-                        Id = Convert.ToUInt32(31 And &HFF)
-                    Case UInt32.Parse(32)
-                        Id = Convert.ToUInt32(32 And &HFF)
-                    Case UInt32.Parse(97)
-                        Id = Convert.ToUInt32(33 And &HFF)
-                    Case UInt32.Parse(226)
-                        Id = Convert.ToUInt32(34 And &HFF)
-                    Case UInt32.Parse(163)
-                        Id = Convert.ToUInt32(35 And &HFF)
-                    Case UInt32.Parse(100)
-                        Id = Convert.ToUInt32(36 And &HFF)
-                    Case UInt32.Parse(37)
-                        Id = Convert.ToUInt32(37 And &HFF)
-                    Case UInt32.Parse(166)
-                        Id = Convert.ToUInt32(38 And &HFF)
-                    Case UInt32.Parse(231)
-                        Id = Convert.ToUInt32(39 And &HFF)
-                    Case UInt32.Parse(168)
-                        Id = Convert.ToUInt32(40 And &HFF)
-                    Case UInt32.Parse(233)
-                        Id = Convert.ToUInt32(41 And &HFF)
-                    Case UInt32.Parse(106)
-                        Id = Convert.ToUInt32(42 And &HFF)
-                    Case UInt32.Parse(43)
-                        Id = Convert.ToUInt32(43 And &HFF)
-                    Case UInt32.Parse(236)
-                        Id = Convert.ToUInt32(44 And &HFF)
-                    Case UInt32.Parse(173)
-                        Id = Convert.ToUInt32(45 And &HFF)
-                    Case UInt32.Parse(46)
-                        Id = Convert.ToUInt32(46 And &HFF)
-                    Case UInt32.Parse(111)
-                        Id = Convert.ToUInt32(47 And &HFF)
-                    Case UInt32.Parse(240)
-                        Id = Convert.ToUInt32(48 And &HFF)
-                    Case UInt32.Parse(177)
-                        Id = Convert.ToUInt32(49 And &HFF)
-                    Case UInt32.Parse(50)
-                        Id = Convert.ToUInt32(50 And &HFF)
-                    Case UInt32.Parse(115)
-                        Id = Convert.ToUInt32(51 And &HFF)
-                    Case UInt32.Parse(180)
-                        Id = Convert.ToUInt32(52 And &HFF)
-                    Case UInt32.Parse(245)
-                        Id = Convert.ToUInt32(53 And &HFF)
-                    Case UInt32.Parse(118)
-                        Id = Convert.ToUInt32(54 And &HFF)
-                    Case UInt32.Parse(55)
-                        Id = Convert.ToUInt32(55 And &HFF)
-                    Case UInt32.Parse(120)
-                        Id = Convert.ToUInt32(56 And &HFF)
-                    Case UInt32.Parse(57)
-                        Id = Convert.ToUInt32(57 And &HFF)
-                    Case UInt32.Parse(186)
-                        Id = Convert.ToUInt32(58 And &HFF)
-                    Case UInt32.Parse(251)
-                        Id = Convert.ToUInt32(59 And &HFF)
-                    Case UInt32.Parse(60)
-                        Id = Convert.ToUInt32(60 And &HFF)
-                    Case UInt32.Parse(125)
-                        Id = Convert.ToUInt32(61 And &HFF)
-                    Case UInt32.Parse(254)
-                        Id = Convert.ToUInt32(62 And &HFF)
-                    Case UInt32.Parse(191)
-                        Id = Convert.ToUInt32(63 And &HFF)
+                Select Case Id
+                    Case 128
+                        Id = 0
+                    Case 193
+                        Id = 1
+                    Case 66
+                        Id = 2
+                    Case 3
+                        Id = 3
+                    Case 196
+                        Id = 4
+                    Case 133
+                        Id = 5
+                    Case 6
+                        Id = 6
+                    Case 71
+                        Id = 7
+                    Case 8
+                        Id = 8
+                    Case 73
+                        Id = 9
+                    Case 202
+                        Id = 10
+                    Case 139
+                        Id = 11
+                    Case 76
+                        Id = 12
+                    Case 13
+                        Id = 13
+                    Case 142
+                        Id = 14
+                    Case 207
+                        Id = 15
+                    Case 80
+                        Id = 16
+                    Case 17
+                        Id = 17
+                    Case 146
+                        Id = 18
+                    Case 211
+                        Id = 19
+                    Case 20
+                        Id = 20
+                    Case 85
+                        Id = 21
+                    Case 214
+                        Id = 22
+                    Case 151
+                        Id = 23
+                    Case 216
+                        Id = 24
+                    Case 153
+                        Id = 25
+                    Case 26
+                        Id = 26
+                    Case 91
+                        Id = 27
+                    Case 156
+                        Id = 28
+                    Case 221
+                        Id = 29
+                    Case 94
+                        Id = 30
+                    Case 31
+                        Id = 31
+                    Case 32
+                        Id = 32
+                    Case 97
+                        Id = 33
+                    Case 226
+                        Id = 34
+                    Case 163
+                        Id = 35
+                    Case 100
+                        Id = 36
+                    Case 37
+                        Id = 37
+                    Case 166
+                        Id = 38
+                    Case 231
+                        Id = 39
+                    Case 168
+                        Id = 40
+                    Case 233
+                        Id = 41
+                    Case 106
+                        Id = 42
+                    Case 43
+                        Id = 43
+                    Case 236
+                        Id = 44
+                    Case 173
+                        Id = 45
+                    Case 46
+                        Id = 46
+                    Case 111
+                        Id = 47
+                    Case 240
+                        Id = 48
+                    Case 177
+                        Id = 49
+                    Case 50
+                        Id = 50
+                    Case 115
+                        Id = 51
+                    Case 180
+                        Id = 52
+                    Case 245
+                        Id = 53
+                    Case 118
+                        Id = 54
+                    Case 55
+                        Id = 55
+                    Case 120
+                        Id = 56
+                    Case 57
+                        Id = 57
+                    Case 186
+                        Id = 58
+                    Case 251
+                        Id = 59
+                    Case 60
+                        Id = 60
+                    Case 125
+                        Id = 61
+                    Case 254
+                        Id = 62
+                    Case 191
+                        Id = 63
                 End Select
                 Return Id
             End Function

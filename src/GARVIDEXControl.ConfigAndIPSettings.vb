@@ -172,13 +172,13 @@ Partial Public Class GARVIDEXControl
             TextFile.WriteLine(line)
             line = "GARVIDEXControl.sc1GARVIDEX.SplitterDistance = " & sc1GARVIDEX.SplitterDistance.ToString
             TextFile.WriteLine(line)
-            line = ";This specifies GARVIDEX DWN File Folder Default: " & Application.StartupPath & "\" & "AVTdwnFiles".ToString
+            line = ";This specifies GARVIDEX DWN File Folder Default: " & Application.StartupPath & "\" & "AVTdwnFiles"
             TextFile.WriteLine(line)
             ' If a folder value is Nothing, ToString throws, Success stays False and the existing
             ' config is kept.
             line = "GARVIDEXControl.AVTDWNFileFolder = " & Info.AVTDWNFileFolder.ToString
             TextFile.WriteLine(line)
-            line = ";This specifies GARVIDEX CMD Log File Folder Default: " & "AVTCMDLogFiles".ToString
+            line = ";This specifies GARVIDEX CMD Log File Folder Default: " & "AVTCMDLogFiles"
             TextFile.WriteLine(line)
             line = "GARVIDEXControl.AVTCMDLogFileFolder = " & Info.AVTCMDLogFileFolder.ToString
             TextFile.WriteLine(line)

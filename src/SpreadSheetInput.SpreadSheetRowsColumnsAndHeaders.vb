@@ -56,7 +56,7 @@ Partial Public Class SpreadSheetInput
                         End If
                         ' With no prefix, an entry reads "Initialize: Expected: Boolean;
                         ' ObjectValue: abc;Defaulted: False".
-                        sb.Append("Initialize") : sb.Append(": Expected: ") : sb.Append("Boolean") : sb.Append("; ObjectValue: ") : sb.Append(Initialize.ToString) : sb.Append(";Defaulted: ") : sb.Append(CBool(False).ToString)
+                        sb.Append("Initialize") : sb.Append(": Expected: ") : sb.Append("Boolean") : sb.Append("; ObjectValue: ") : sb.Append(Initialize.ToString) : sb.Append(";Defaulted: ") : sb.Append(False.ToString)
                         ErrorList.Add(sb.ToString)
                     End Try
                 Else
@@ -80,7 +80,7 @@ Partial Public Class SpreadSheetInput
                         If ErrorList.Count = 0 Then
                             If ErrorListRowDescription.Length > 0 Then sb.Append(ErrorListRowDescription)
                         End If
-                        sb.Append("iRowCount") : sb.Append(": Expected: ") : sb.Append("Integer") : sb.Append("; ObjectValue: ") : sb.Append(iRowCount.ToString) : sb.Append(";Defaulted: ") : sb.Append(CInt(0).ToString)
+                        sb.Append("iRowCount") : sb.Append(": Expected: ") : sb.Append("Integer") : sb.Append("; ObjectValue: ") : sb.Append(iRowCount.ToString) : sb.Append(";Defaulted: ") : sb.Append(0.ToString)
                         ErrorList.Add(sb.ToString)
                     End Try
                 End If
@@ -94,7 +94,7 @@ Partial Public Class SpreadSheetInput
                         If ErrorList.Count = 0 Then
                             If ErrorListRowDescription.Length > 0 Then sb.Append(ErrorListRowDescription)
                         End If
-                        sb.Append("iColumnCount") : sb.Append(": Expected: ") : sb.Append("Integer") : sb.Append("; ObjectValue: ") : sb.Append(iColumnCount.ToString) : sb.Append(";Defaulted: ") : sb.Append(CInt(0).ToString)
+                        sb.Append("iColumnCount") : sb.Append(": Expected: ") : sb.Append("Integer") : sb.Append("; ObjectValue: ") : sb.Append(iColumnCount.ToString) : sb.Append(";Defaulted: ") : sb.Append(0.ToString)
                         ErrorList.Add(sb.ToString)
                     End Try
                 End If
@@ -108,7 +108,7 @@ Partial Public Class SpreadSheetInput
                         If ErrorList.Count = 0 Then
                             If ErrorListRowDescription.Length > 0 Then sb.Append(ErrorListRowDescription)
                         End If
-                        sb.Append("iActiveRowIdx") : sb.Append(": Expected: ") : sb.Append("Integer") : sb.Append("; ObjectValue: ") : sb.Append(iActiveRowIdx.ToString) : sb.Append(";Defaulted: ") : sb.Append(CInt(0).ToString)
+                        sb.Append("iActiveRowIdx") : sb.Append(": Expected: ") : sb.Append("Integer") : sb.Append("; ObjectValue: ") : sb.Append(iActiveRowIdx.ToString) : sb.Append(";Defaulted: ") : sb.Append(0.ToString)
                         ErrorList.Add(sb.ToString)
                     End Try
                 End If
@@ -122,7 +122,7 @@ Partial Public Class SpreadSheetInput
                         If ErrorList.Count = 0 Then
                             If ErrorListRowDescription.Length > 0 Then sb.Append(ErrorListRowDescription)
                         End If
-                        sb.Append("iActiveColumnIdx") : sb.Append(": Expected: ") : sb.Append("Integer") : sb.Append("; ObjectValue: ") : sb.Append(iActiveColumnIdx.ToString) : sb.Append(";Defaulted: ") : sb.Append(CInt(0).ToString)
+                        sb.Append("iActiveColumnIdx") : sb.Append(": Expected: ") : sb.Append("Integer") : sb.Append("; ObjectValue: ") : sb.Append(iActiveColumnIdx.ToString) : sb.Append(";Defaulted: ") : sb.Append(0.ToString)
                         ErrorList.Add(sb.ToString)
                     End Try
                 End If
@@ -136,7 +136,7 @@ Partial Public Class SpreadSheetInput
                         If ErrorList.Count = 0 Then
                             If ErrorListRowDescription.Length > 0 Then sb.Append(ErrorListRowDescription)
                         End If
-                        sb.Append("iRowHeaderVisible") : sb.Append(": Expected: ") : sb.Append("Boolean") : sb.Append("; ObjectValue: ") : sb.Append(iRowHeaderVisible.ToString) : sb.Append(";Defaulted: ") : sb.Append(CBool(False).ToString)
+                        sb.Append("iRowHeaderVisible") : sb.Append(": Expected: ") : sb.Append("Boolean") : sb.Append("; ObjectValue: ") : sb.Append(iRowHeaderVisible.ToString) : sb.Append(";Defaulted: ") : sb.Append(False.ToString)
                         ErrorList.Add(sb.ToString)
                     End Try
                 End If
@@ -300,7 +300,7 @@ Partial Public Class SpreadSheetInput
                 Dim nColumnIdx As Integer = -1
                 If IsNothing(ColumnIdx) = False Then
                     Try
-                        nColumnIdx = CType(ColumnIdx, Integer)
+                        nColumnIdx = ColumnIdx
                     Catch ex As Exception
                         sb = New StringBuilder
                         If ErrorList.Count = 0 Then

@@ -87,9 +87,7 @@ Partial Public Class SpreadSheetInput
               ' message.
               fontname = ifontname.Trim
             End If
-            ' Keep this literal equal to Defaults.fontsize, because the error text reports
-            ' Defaults.fontsize as the value that was kept.
-            Dim fontsize As Single = 8.25!
+            Dim fontsize As Single = Defaults.fontsize
             If Not IsNothing(ifontsize) Then
               Try
                 ' A value of "10" gives 10.0. A value of "abc" throws, so 8.25 stays in place and
@@ -107,9 +105,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("Single")
                 errMsg.Append("; ObjectValue: ")
-                errMsg.Append(CStr(ifontsize.ToString))
+                errMsg.Append(ifontsize.ToString)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(Defaults.fontsize.ToString))
+                errMsg.Append(Defaults.fontsize.ToString)
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -130,9 +128,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("Boolean")
                 errMsg.Append("; ObjectValue: ")
-                errMsg.Append(CStr(iisBold.ToString))
+                errMsg.Append(iisBold.ToString)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(Defaults.isBold.ToString))
+                errMsg.Append(Defaults.isBold.ToString)
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -151,9 +149,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("Boolean")
                 errMsg.Append("; ObjectValue: ")
-                errMsg.Append(CStr(iisItalic.ToString))
+                errMsg.Append(iisItalic.ToString)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(Defaults.isItalic.ToString))
+                errMsg.Append(Defaults.isItalic.ToString)
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -172,9 +170,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("Boolean")
                 errMsg.Append("; ObjectValue: ")
-                errMsg.Append(CStr(iisStrikeout.ToString))
+                errMsg.Append(iisStrikeout.ToString)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(Defaults.isStrikeout.ToString))
+                errMsg.Append(Defaults.isStrikeout.ToString)
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -199,9 +197,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("Boolean")
                 errMsg.Append("; ObjectValue: ")
-                errMsg.Append(CStr(iVerticalAlignment.ToString))
+                errMsg.Append(iVerticalAlignment.ToString)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(Defaults.VerticalAlignment.ToString))
+                errMsg.Append(Defaults.VerticalAlignment.ToString)
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -222,9 +220,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("Boolean")
                 errMsg.Append("; ObjectValue: ")
-                errMsg.Append(CStr(iHorizontalAlignment.ToString))
+                errMsg.Append(iHorizontalAlignment.ToString)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(Defaults.HorizontalAlignment.ToString))
+                errMsg.Append(Defaults.HorizontalAlignment.ToString)
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -242,9 +240,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("String")
                 errMsg.Append("; StringValue: ")
-                errMsg.Append(CStr(iOriginalValue))
+                errMsg.Append(iOriginalValue)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(""))
+                errMsg.Append("")
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -262,9 +260,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("String")
                 errMsg.Append("; StringValue: ")
-                errMsg.Append(CStr(iEditValue))
+                errMsg.Append(iEditValue)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(""))
+                errMsg.Append("")
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -293,9 +291,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("String")
                 errMsg.Append("; StringValue: ")
-                errMsg.Append(CStr(iArray))
+                errMsg.Append(iArray)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(""))
+                errMsg.Append("")
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -314,9 +312,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("Boolean")
                 errMsg.Append("; ObjectValue: ")
-                errMsg.Append(CStr(iisInteger.ToString))
+                errMsg.Append(iisInteger.ToString)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(Defaults.isInteger.ToString))
+                errMsg.Append(Defaults.isInteger.ToString)
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -334,9 +332,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("Boolean")
                 errMsg.Append("; ObjectValue: ")
-                errMsg.Append(CStr(iisNumericValue.ToString))
+                errMsg.Append(iisNumericValue.ToString)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(Defaults.isNumericValue.ToString))
+                errMsg.Append(Defaults.isNumericValue.ToString)
                 retList.Add(errMsg.ToString)
               End Try
             End If
@@ -361,9 +359,9 @@ Partial Public Class SpreadSheetInput
                 errMsg.Append(": Expected: ")
                 errMsg.Append("String")
                 errMsg.Append("; StringValue: ")
-                errMsg.Append(CStr(iFormatStyle))
+                errMsg.Append(iFormatStyle)
                 errMsg.Append(";Defaulted: ")
-                errMsg.Append(CStr(""))
+                errMsg.Append("")
                 retList.Add(errMsg.ToString)
               End Try
             End If
