@@ -66,7 +66,7 @@ Public Class COMTabTests
     ''' </summary>
     Private Function OpenLogDialog() As Form
         COMAVTControl.Configuration.LogFolderName = Path.GetTempPath().TrimEnd("/"c)
-        COMAVTControl.Configuration.LogFilename = "j16"
+        COMAVTControl.Configuration.LogFilename = "comlog"
         P.UiBegin(Sub() UserClick(C.cbLogToFolder))
         Return P.WaitForWindow("Select Log Folder")
     End Function
@@ -97,7 +97,7 @@ Public Class COMTabTests
 
         ' Add/Replace and Remove, saved as TestForm saves them at closing, read back as at a start.
         P.Ui(Sub()
-                 C.cbDiagnosticCOMMsg.Text = "J14 slave 38"
+                 C.cbDiagnosticCOMMsg.Text = "LIN slave 38"
                  C.BtnAdd.PerformClick()
              End Sub)
         Assert.True(COMAVTControl.Configuration.DiagnosticCOMCommands_UpdatedFlg)
@@ -106,15 +106,15 @@ Public Class COMTabTests
                  C.LoadDiagnosticCOMMsgs()
                  C.SetupcbDiagnosticCOMMsgForPortName("LIN0")
              End Sub)
-        Assert.Contains("J14 slave 38,0x38,00 22 33,0x38,LIN0", File.ReadAllText("DiagnosticCOMAVTmsgs.csv"))
-        Assert.Contains("J14 slave 38", P.Ui(Function() C.cbDiagnosticCOMMsg.Items.Cast(Of String).ToList))
+        Assert.Contains("LIN slave 38,0x38,00 22 33,0x38,LIN0", File.ReadAllText("DiagnosticCOMAVTmsgs.csv"))
+        Assert.Contains("LIN slave 38", P.Ui(Function() C.cbDiagnosticCOMMsg.Items.Cast(Of String).ToList))
         P.Ui(Sub()
-                 C.cbDiagnosticCOMMsg.Text = "J14 slave 38"
+                 C.cbDiagnosticCOMMsg.Text = "LIN slave 38"
                  C.BtnRemove.PerformClick()
                  C.WriteDiagnosticCOMMsgsDefault()
              End Sub)
-        Assert.DoesNotContain("J14 slave 38", File.ReadAllText("DiagnosticCOMAVTmsgs.csv"))
-        Assert.DoesNotContain("J14 slave 38", P.Ui(Function() C.cbDiagnosticCOMMsg.Items.Cast(Of String).ToList))
+        Assert.DoesNotContain("LIN slave 38", File.ReadAllText("DiagnosticCOMAVTmsgs.csv"))
+        Assert.DoesNotContain("LIN slave 38", P.Ui(Function() C.cbDiagnosticCOMMsg.Items.Cast(Of String).ToList))
     End Sub
 
     <Fact>
@@ -178,13 +178,13 @@ Public Class COMTabTests
         Dim Saved = COMAVTControl.Configuration
         Directory.CreateDirectory(Folder)
         Try
-            SaveInLogDialog(OpenLogDialog(), Path.Combine(Folder, "j16.csv"))
+            SaveInLogDialog(OpenLogDialog(), Path.Combine(Folder, "comlog.csv"))
             Assert.True(ProgramFixture.WaitFor(Function() Directory.GetFiles(Folder).Length = 1))
             Send("CAN0", "0x7E0", "02 10 03", "0x7E8", "50 03")
             Send("CAN1", "0x7E1", "02 10 02", "0x7E9", "50 02")
             P.Ui(Sub() C.cbLogToFolder.Checked = False)
             Send("CAN0", "0x7E0", "02 10 01", "0x7E8", "50 01")
-            Dim Lines = File.ReadAllLines(Path.Combine(Folder, "j16_000000001.csv")).Where(Function(l) l.Length > 0).ToArray
+            Dim Lines = File.ReadAllLines(Path.Combine(Folder, "comlog_000000001.csv")).Where(Function(l) l.Length > 0).ToArray
             Assert.StartsWith("Date,Time,DUTIdx,GARVIDEXOffsetOfDUTIdx,Port Name,Xmit/Rcv,ID (PID),EDL,BRS,D0,", Lines(0))
             Assert.Equal({"CAN0,Xmit,0x7E0,NA,NA,02,10,03", "CAN0,Rcv,0x7E8,NON_CANFD,Data_Normal,02,50,03", "CAN1,Xmit,0x7E1,NA,NA,02,10,02", "CAN1,Rcv,0x7E9,NON_CANFD,Data_Normal,02,50,02"},
                          Lines.Skip(1).Select(Function(l) String.Join(",", l.Split(","c).Skip(4).Take(8))))
@@ -201,10 +201,10 @@ Public Class COMTabTests
     <Fact>
     Public Sub TheDriveRootCancelAndLowDriveSpaceLogNothing()
         Dim Saved = COMAVTControl.Configuration
-        SaveInLogDialog(OpenLogDialog(), "/j16root.csv")
+        SaveInLogDialog(OpenLogDialog(), "/comlogroot.csv")
         CloseBox("Invalid Folder!")
         P.CloseWindow(P.WaitForWindow("Select Log Folder"), DialogResult.Cancel)
-        Assert.False(File.Exists("/j16root_000000001.csv"))
+        Assert.False(File.Exists("/comlogroot_000000001.csv"))
         P.Ui(Sub() C.cbLogToFolder.Checked = False)
         COMAVTControl.Configuration.LogFolderName = Saved.LogFolderName
         COMAVTControl.Configuration.LogFilename = Saved.LogFilename
