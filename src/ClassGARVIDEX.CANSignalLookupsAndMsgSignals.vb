@@ -143,7 +143,7 @@ Partial Public Class ClassGARVIDEX
                 _LastIdx = -1
                 If Not IsNothing(CANMsgSignalsArray) Then
                     For i As Integer = 0 To CANMsgSignalsArray1DimLen - 1
-                        If CANMsgSignalsArray(DUTIdx, i).Msg.Signals.SignalsArrayIdx > _LastIdx Then
+                        If CANMsgSignalsArray(DUTIdx, i).Msg.Signals.SignalsArrayIdx >= 0 Then
                             _LastIdx = i
                         End If
                     Next
@@ -206,7 +206,7 @@ Partial Public Class ClassGARVIDEX
                 _LastIdx = -1
                 If Not IsNothing(Extra_CANMsgSignalsArray) Then
                     For i As Integer = 0 To Extra_CANMsgSignalsArray1DimLen - 1
-                        If Extra_CANMsgSignalsArray(DUTIdx, i).Msg.Signals.SignalsArrayIdx > _LastIdx Then
+                        If Extra_CANMsgSignalsArray(DUTIdx, i).Msg.Signals.SignalsArrayIdx >= 0 Then
                             _LastIdx = i
                         End If
                     Next

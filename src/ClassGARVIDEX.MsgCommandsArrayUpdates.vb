@@ -524,14 +524,14 @@ Partial Public Class ClassGARVIDEX
             End Function
             ''' <summary>
             ''' Scans every row of this DUT. Returns -1 when the array is Nothing, when the row
-            ''' count is 0, or when no row's CommandsArrayIdx exceeds the running value.
+            ''' count is 0, or when no row's CommandsArrayIdx is zero or more.
             ''' </summary>
             Public Function FindLastCANMsgsCommandsArrayIdx(ByVal DUTIdx As Integer) As Integer
                 Dim LastCANMsgCommandsArrayIdx As Integer = -1
 
                 If Not IsNothing(CANMsgCommandsArray) Then
                     For row As Integer = 0 To CANMsgCommandsArray1DimLen - 1
-                        If CANMsgCommandsArray(DUTIdx, row).Msg.Commands.CommandsArrayIdx > LastCANMsgCommandsArrayIdx Then
+                        If CANMsgCommandsArray(DUTIdx, row).Msg.Commands.CommandsArrayIdx >= 0 Then
                             LastCANMsgCommandsArrayIdx = row
                         End If
                     Next row
@@ -564,7 +564,7 @@ Partial Public Class ClassGARVIDEX
 
                 If Not IsNothing(Extra_CANMsgCommandsArray) Then
                     For row As Integer = 0 To Extra_CANMsgCommandsArray1DimLen - 1
-                        If Extra_CANMsgCommandsArray(DUTIdx, row).Msg.Commands.CommandsArrayIdx > LastExtra_CANMsgCommandsArrayIdx Then
+                        If Extra_CANMsgCommandsArray(DUTIdx, row).Msg.Commands.CommandsArrayIdx >= 0 Then
                             LastExtra_CANMsgCommandsArrayIdx = row
                         End If
                     Next row
