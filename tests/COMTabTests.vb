@@ -60,6 +60,9 @@ Public Class COMTabTests
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Box, {EventArgs.Empty})
     End Sub
 
+    ' Set once the click of OpenLogDialog has run all its handlers, the dialog closed.
+    Private LogClickReturned As Boolean
+
     ''' <summary>
     ''' Log to Folder as the user clicks it, with a folder remembered from before (the dialog opens
     ''' there; without one it starts at "C:\", which Mono does not have).
@@ -67,7 +70,11 @@ Public Class COMTabTests
     Private Function OpenLogDialog() As Form
         COMAVTControl.Configuration.LogFolderName = Path.GetTempPath().TrimEnd("/"c)
         COMAVTControl.Configuration.LogFilename = "comlog"
-        P.UiBegin(Sub() UserClick(C.cbLogToFolder))
+        LogClickReturned = False
+        P.UiBegin(Sub()
+                      UserClick(C.cbLogToFolder)
+                      LogClickReturned = True
+                  End Sub)
         Return P.WaitForWindow("Select Log Folder")
     End Function
 
@@ -204,6 +211,8 @@ Public Class COMTabTests
         SaveInLogDialog(OpenLogDialog(), "/comlogroot.csv")
         CloseBox("Invalid Folder!")
         P.CloseWindow(P.WaitForWindow("Select Log Folder"), DialogResult.Cancel)
+        ' The click's own drive space check comes after the dialog; it must be done before the limit is raised.
+        Assert.True(ProgramFixture.WaitFor(Function() LogClickReturned))
         Assert.False(File.Exists("/comlogroot_000000001.csv"))
         P.Ui(Sub() C.cbLogToFolder.Checked = False)
         COMAVTControl.Configuration.LogFolderName = Saved.LogFolderName
