@@ -102,23 +102,19 @@ Public Class ApplicationLogTests
 
     <Fact>
     Public Sub ALogLongerThanTheGridKeepsEveryEntryInOrder()
-        Dim Messages = Function(Subroutine As String) P.Ui(Function()
-                                                                Dim Sheet = Log.ApplicationLogSpread.Sheets(0)
-                                                                Return Enumerable.Range(0, Sheet.RowCount).Where(Function(r) Sheet.GetText(r, 2) = Subroutine).Select(Function(r) Sheet.GetText(r, 3)).ToList()
-                                                            End Function)
         Dim Count = P.Ui(Function() Log.ApplicationLogSpread.Sheets(0).RowCount) + 3
         For i = 0 To Count - 1
             TestForm.TestInfo.LogApplicationError.AddErrorEntry("Grow", -9015, "{0}", "g" & i)
         Next
-        Assert.Equal(Enumerable.Range(0, Count).Select(Function(i) "g" & i), Messages("Grow"))
+        Assert.Equal(Enumerable.Range(0, Count).Select(Function(i) "-9015|Grow|g" & i), Rows().Where(Function(Row) Row.StartsWith("-9015|Grow|")))
 
         Count = P.Ui(Function() Log.ApplicationLogSpread.Sheets(0).RowCount) + 5
         File.WriteAllLines("LongAppLog.csv", {"Time,Error Code,Subroutine,Message"}.Concat(Enumerable.Range(0, Count).Select(Function(i) "2026-01-02 03:04:05,-2001,Long,l" & i)))
         OpenInViewer(Path.GetFullPath("LongAppLog.csv"))
         Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() Log.AppLogFilenameLoaded.Text).Contains("LongAppLog")))
-        Dim Saved = Messages("Long")
+        Dim Saved = Rows()
         P.Ui(Sub() Log.mnuClose.PerformClick())
-        Assert.Equal(Enumerable.Range(0, Count).Select(Function(i) "l" & i), Saved)
+        Assert.Equal(Enumerable.Range(0, Count).Select(Function(i) "-2001|Long|l" & i), Saved)
     End Sub
 
     <Fact>
