@@ -22,8 +22,9 @@ Partial Public Class ClassGARVIDEX
                 End If
 
                 If Not (IsNothing(Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CommandsToSend)) AndAlso Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).CommandsToSend.Count > 0 Then
-                    ' The flag waives the InitializeRcvMsgTime wait only for the first command
-                    ' after an initialization request. It is cleared on the next line even if the
+                    ' The flag waives the InitializeRcvMsgTime wait for the next command. It is set
+                    ' by the initialization request and, while initializing, by each reply of the
+                    ' device (LogCOMMessage). It is cleared on the next line even if the
                     ' between-commands check then exits, so it is used up once.
                     If Not Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).InitializeRcvMsgFlg AndAlso Not Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).InitializeRcvMsgTimer.Elapsed.TotalSeconds > Configuration.InitializeRcvMsgTime Then Exit Sub
                     Configuration.GARVIDEX(_GARVIDEXIdx, _GARVIDEXOffsetOfDUTIdx).InitializeRcvMsgFlg = False

@@ -300,9 +300,9 @@ Partial Public Class ClassGARVIDEX
             Public Function GetCANIDUInt32(ID As String, ByRef Id29Bit As Boolean, ByRef IDHex As String, ByRef IDHexPadded As String) As UInt32
                 Dim IdUInt32 = UInt32.MaxValue
                 Try
-                    ' The "+" that marks an extended ID is removed before the hex check so that
-                    ' text such as "+100" still passes.
-                    If (ID.Trim.Length > 0 AndAlso IsNumeric("&H" & ID.Replace("+", ""))) Then
+                    ' The "+" that marks an extended ID, a 0x or &H prefix and spaces are removed
+                    ' before the hex check, as for the conversion, so "+100" and "07 E0" pass.
+                    If (ID.Trim.Length > 0 AndAlso IsNumeric("&H" & ID.ToUpper.Replace("0X", "").Replace("&H", "").Replace(" ", "").Replace("+", ""))) Then
                         ' If the conversion throws, the Catch below runs and IdUInt32 stays at
                         ' MaxValue.
                         IdUInt32 = Convert.ToUInt32(ID.ToUpper.Replace("0X", "").Replace("&H", "").Replace(" ", "").Replace("+", "").Trim, 16)

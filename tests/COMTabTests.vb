@@ -150,6 +150,10 @@ Public Class COMTabTests
                  GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(C.tbRcvID, {New KeyEventArgs(Keys.ControlKey)})
              End Sub)
         Assert.Equal("0x140|0x148", P.Ui(Function() C.tbSendID.Text & "|" & C.tbRcvID.Text))
+        ' An ID pasted with a space between its bytes is a good ID, and it is sent.
+        Send("CAN0", "07 E0", "02 10 03", "0x7E8")
+        Assert.Equal(TesterParameters.TextNormal, P.Ui(Function() C.tbSendID.BackColor))
+        Assert.True(ProgramFixture.WaitFor(Function() P.DeviceOutput().Substring(Mark).Contains("07 E0 02 10 03"), 5))
     End Sub
 
     <Fact>
