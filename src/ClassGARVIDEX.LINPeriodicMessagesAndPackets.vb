@@ -224,7 +224,7 @@ CleanUp:
                         dataBytesLen += 1
                         dataBytesCount += 1
                     Next i
-                    If (dataBytesIndex + dataBytesLen) < 16 Then
+                    If (dataBytesIndex + dataBytesLen) <= 16 Then
                         ' In the short form the first byte is &H70 plus the packet length minus
                         ' one; a 12-byte packet starts with &H7B. The same rule gives &H74 and
                         ' &H75 for the 5- and 6-byte interval packets.
@@ -267,7 +267,7 @@ CleanUp:
                             End If
                         End If
                     Else
-                        ' Long form for 16 or more bytes: type &H11, and byte 1 holds the data
+                        ' Long form for more than 16 bytes: type &H11, and byte 1 holds the data
                         ' byte count plus one. The channel moves to byte 2 as &H20 plus the
                         ' channel. Byte 3 carries only the 29-bit, bit-rate and FD flags, and byte
                         ' 4 holds the message number. These overwrite the data tokens at those

@@ -337,6 +337,15 @@ Public Class LibraryTests
                 .UpdateGARVIDEXPeriodicsUsingCANMsgSignalsArrayAndCANSignalsArrayIdx(0, TestForm.PIF.GARVIDEX.GARVIDEXClass, Mode, False, False, False, ClassGARVIDEX.RcvAndXmitMsgTypes.TestThreadSignals)
                 Assert.True(P.DeviceGot(M, "RX 74 1A 00 02 00"))
                 Assert.False(.CANMsgSignalsArray(0, 0).Msg.GARVIDEX.Enabled)
+                ' A 29-bit ID with eight data bytes still fits the short form (7F), its ID intact.
+                For i = 0 To 1
+                    .CANSignalsArray(0, i).Signals.Id = &H18FEF100UI : .CANSignalsArray(0, i).Signals.Id29Bit = True
+                Next
+                .CANMsgSignalsArray(0, 0).Msg.Xmit.Id = .GetCANIDUInt32("0x18FEF100", .CANMsgSignalsArray(0, 0).Msg.Xmit.Id29bit, .CANMsgSignalsArray(0, 0).Msg.Xmit.IdHex, .CANMsgSignalsArray(0, 0).Msg.Xmit.IdHexPadded)
+                M = Mark()
+                .UpdateGARVIDEXPeriodicsUsingCANMsgSignalsArrayAndCANSignalsArrayIdx(0, TestForm.PIF.GARVIDEX.GARVIDEXClass, Mode, True, False, True, ClassGARVIDEX.RcvAndXmitMsgTypes.TestThreadSignals)
+                Assert.True(P.DeviceGot(M, "RX 7F 18 80 02 18 FE F1 00 B9 04 02 00 00 00 00 00"))
+                .UpdateGARVIDEXPeriodicsUsingCANMsgSignalsArrayAndCANSignalsArrayIdx(0, TestForm.PIF.GARVIDEX.GARVIDEXClass, Mode, False, False, False, ClassGARVIDEX.RcvAndXmitMsgTypes.TestThreadSignals)
                 Dim Heat = .FindLINSignalArrayIdxByPortNameMessageNameAndSignalName(0, "LIN0", "Seat", "Heat")
                 .UpdateLINSignalsArrayUsingSetValue(0, Heat, "Seat", "3")
                 M = Mark()
