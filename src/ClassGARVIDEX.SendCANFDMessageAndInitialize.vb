@@ -33,10 +33,10 @@ Partial Public Class ClassGARVIDEX
                     End If
                     RelayBitCount += 2
 
-                    ' The message fits in one frame only when TX_DL is one of the CAN FD data
-                    ' lengths listed and DLC does not exceed it. Anything else takes the
-                    ' multi-packet path.
-                    If (COMSND.Msg.TX_DL = 8 AndAlso COMSND.Msg.Xmit.DLC <= 8) OrElse
+                    ' The message fits in one frame when DLC does not exceed TX_DL, as for each
+                    ' CAN FD data length listed (the COM tab sets TX_DL to the number of bytes
+                    ' typed). Anything else takes the multi-packet path.
+                    If (COMSND.Msg.Xmit.DLC <= COMSND.Msg.TX_DL) OrElse
                        (COMSND.Msg.TX_DL = 8 AndAlso COMSND.Msg.Xmit.DLC <= 8) OrElse
                        (COMSND.Msg.TX_DL = 12 AndAlso COMSND.Msg.Xmit.DLC <= 12) OrElse
                        (COMSND.Msg.TX_DL = 16 AndAlso COMSND.Msg.Xmit.DLC <= 16) OrElse

@@ -319,7 +319,9 @@ Public Class COMTabTests
             ' A multi-frame request whose flow control never comes is logged; the device stays connected.
             Send("CAN0", "0x7E0", "10 0B 22 F1 90 41 42 43 44 45 46 47 48", "0x7E9")
             Dim Log = P.Ui(Function() CType(P.Form.tpApplicationLog.Controls(0), ApplicationLogControl).ApplicationLogSpread.Sheets(0))
+            Dim NoFlowControlErrors = Function() P.Ui(Function() Enumerable.Range(0, Log.RowCount).Count(Function(r) Log.GetText(r, 3).Contains("No flow control received")))
             Assert.True(ProgramFixture.WaitFor(Function() P.Ui(Function() Enumerable.Range(0, Log.RowCount).Any(Function(r) Log.GetText(r, 3).Contains("No flow control received for expected id 0x7E9"))), 5))
+            Dim ErrorsBeforeCANFD = NoFlowControlErrors()
             Assert.True(ClassGARVIDEX.Configuration.GARVIDEX(0, 0).DeviceStatusFlg AndAlso ClassGARVIDEX.Configuration.GARVIDEX(0, 0).InitializedFlg)
 
             ' Device ISO15765 mode: one 12 HH LL request, the setting saved, its warning text shown.
@@ -347,6 +349,8 @@ Public Class COMTabTests
             DeviceGot("11 11 02 30 07 E2 00 0B 22 F1 90 41 42 43 44 45 46 47 48")
             Send("CAN2", "0x7E2", "02 10 03", "0x7EA", "50 03")
             DeviceGot("07 02 30 07 E2 02 10 03")
+            ' A CAN FD message of up to 64 bytes goes out whole in one frame; it waits for no flow control.
+            Assert.Equal(ErrorsBeforeCANFD, NoFlowControlErrors())
         Finally
             P.Ui(Sub()
                      C.cbHigh_NormalSpeed.Checked = False
