@@ -433,7 +433,9 @@ Partial Module TesterCommonFunctions
             ExponentialPart = BitCount - 9
         End If
 
-        Do Until TempFloating <= 0 OrElse TempExponential >= ExponentialPart
+        ' Below 1 the leading zeros of the fraction do not count: it is read on until it holds 24
+        ' significant bits, the whole mantissa.
+        Do Until TempFloating <= 0 OrElse (TempExponential >= ExponentialPart AndAlso (IntegerPart > 0 OrElse ReturnValue >= &H800000UI))
 
             TempFloating *= 2
             ReturnValue <<= 1

@@ -202,7 +202,7 @@ Public Class LibraryTests
         Assert.True(ConvertHexStringToBytes("0AFF10", Bytes))
         Assert.Equal(New Byte() {10, 255, 16}, Bytes)
         Assert.Equal("0A FF 10", ConvertBytestoString(Bytes, True).Trim)
-        Assert.Equal("40700000", ConvertFloatToHex32(3.75))
+        Assert.Equal({"40700000", "38D1B717"}, {ConvertFloatToHex32(3.75), ConvertFloatToHex32(0.0001)})
         Assert.Equal(-2.5, ConvertHex32ToFloat("C0200000"))
         Assert.Equal("34 32", ConvertHexByteToBCDChr(&H42))
         Assert.Equal(CUInt(&H1234), ConvertBCDChrToUInt32("31 32 33 34"))
