@@ -33,18 +33,10 @@ Partial Public Class ClassGARVIDEX
                     End If
                     RelayBitCount += 2
 
-                    ' The message fits in one frame when DLC does not exceed TX_DL, as for each
-                    ' CAN FD data length listed (the COM tab sets TX_DL to the number of bytes
-                    ' typed). Anything else takes the multi-packet path.
-                    If (COMSND.Msg.Xmit.DLC <= COMSND.Msg.TX_DL) OrElse
-                       (COMSND.Msg.TX_DL = 8 AndAlso COMSND.Msg.Xmit.DLC <= 8) OrElse
-                       (COMSND.Msg.TX_DL = 12 AndAlso COMSND.Msg.Xmit.DLC <= 12) OrElse
-                       (COMSND.Msg.TX_DL = 16 AndAlso COMSND.Msg.Xmit.DLC <= 16) OrElse
-                       (COMSND.Msg.TX_DL = 20 AndAlso COMSND.Msg.Xmit.DLC <= 20) OrElse
-                       (COMSND.Msg.TX_DL = 24 AndAlso COMSND.Msg.Xmit.DLC <= 24) OrElse
-                       (COMSND.Msg.TX_DL = 32 AndAlso COMSND.Msg.Xmit.DLC <= 32) OrElse
-                       (COMSND.Msg.TX_DL = 48 AndAlso COMSND.Msg.Xmit.DLC <= 48) OrElse
-                       (COMSND.Msg.TX_DL = 64 AndAlso COMSND.Msg.Xmit.DLC <= 64) Then
+                    ' The message fits in one frame when DLC does not exceed TX_DL (the COM tab
+                    ' sets TX_DL to the number of bytes typed). Anything else takes the
+                    ' multi-packet path.
+                    If COMSND.Msg.Xmit.DLC <= COMSND.Msg.TX_DL Then
 
                         ' No flow control is expected for a single frame. An _GARVIDEXIdx of -1 or less
                         ' means this handler drives an extra box.

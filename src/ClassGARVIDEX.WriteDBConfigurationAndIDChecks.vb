@@ -301,11 +301,12 @@ Partial Public Class ClassGARVIDEX
                 Dim IdUInt32 = UInt32.MaxValue
                 Try
                     ' The "+" that marks an extended ID, a 0x or &H prefix and spaces are removed
-                    ' before the hex check, as for the conversion, so "+100" and "07 E0" pass.
-                    If (ID.Trim.Length > 0 AndAlso IsNumeric("&H" & ID.ToUpper.Replace("0X", "").Replace("&H", "").Replace(" ", "").Replace("+", ""))) Then
+                    ' before the hex check and the conversion, so "+100" and "07 E0" pass.
+                    Dim IdDigits As String = ID.ToUpper.Replace("0X", "").Replace("&H", "").Replace(" ", "").Replace("+", "").Trim
+                    If (ID.Trim.Length > 0 AndAlso IsNumeric("&H" & IdDigits)) Then
                         ' If the conversion throws, the Catch below runs and IdUInt32 stays at
                         ' MaxValue.
-                        IdUInt32 = Convert.ToUInt32(ID.ToUpper.Replace("0X", "").Replace("&H", "").Replace(" ", "").Replace("+", "").Trim, 16)
+                        IdUInt32 = Convert.ToUInt32(IdDigits, 16)
                         ' The ID is treated as 29-bit when its value is above 2047 (0x7FF, the
                         ' largest 11-bit value) or when the text starts with "+". The "+" is
                         ' checked on the untrimmed text, so it must be the very first character.
